@@ -1,0 +1,18 @@
+Public Class CClientControllerModbusInputCSVFileLine
+    ''' <summary>
+    ''' Upper bound 1 gives two columns, indices 0 and 1.
+    ''' </summary>
+    Public csvFileLineColumns(1) As String
+End Class
+Public Class CClientControllerModbusInputCSVParser
+    ' only one parser is needed
+    Const CLIENT_CONTROLLER_MODBUS_INPUT_CSV_PARSER_MAX_COMMAND_NUMBER As Integer = 255
+    ''' <summary>
+    ''' Largest value a 16-bit register number can hold.
+    ''' </summary>
+    Const CLIENT_CONTROLLER_MODBUS_INPUT_CSV_PARSER_MAX_REGISTER_NUMBER As Integer = 65535
+
+    Public Function CheckUniqueTestData(ByRef inputCSVFile As CInputCSVFile, ByRef outputControlArray As COutputControlArray, ByVal clientControllerId As TClientControllerId) As Boolean
+
+    End Function
+End Class

@@ -1,0 +1,42 @@
+Option Strict On
+Option Explicit On
+Imports VB = Microsoft.VisualBasic
+Public Enum TTestStepResult
+    TEST_STEP_RESULT_OK
+    TEST_STEP_RESULT_NO_RESPONSE
+    TEST_STEP_RESULT_INVALID_CSV_DATA
+    TEST_STEP_RESULT_INVALID_COMMAND_NUMBER
+    TEST_STEP_RESULT_INVALID_DATA_ADDRESS
+    TEST_STEP_RESULT_INVALID_TEST_STEP_TYPE
+    TEST_STEP_RESULT_COUNT
+End Enum
+
+Public Enum TTestCoordinatorResultIndex
+    TEST_COORDINATOR_RESULT_INDEX_1
+    TEST_COORDINATOR_RESULT_INDEX_2
+    ''' <summary>
+    ''' The count is 2, giving slot indices 0 and 1.
+    ''' </summary>
+    TEST_COORDINATOR_RESULT_COUNT
+End Enum
+
+Public Enum TTestStepType As Integer
+    TEST_STEP_TYPE_WRITE
+    TEST_STEP_TYPE_COMPARE_DIRECT
+    TEST_STEP_TYPE_COMPARE_PREDEFINED
+    TEST_STEP_TYPE_COMPARE_DATA_MODIFIER
+    TEST_STEP_TYPE_READ
+    TEST_STEP_TYPE_WRITE_LAST
+    TEST_STEP_TYPE_UNKNOWN
+    ''' <summary>
+    ''' Members number from 0, so TEST_STEP_TYPE_COUNT is 7; new step types belong before it.
+    ''' </summary>
+    TEST_STEP_TYPE_COUNT
+End Enum
+
+Public Enum TStopSessionResult
+    STOP_SESSION_RESULT_OK
+    STOP_SESSION_RESULT_COULD_NOT_STOP_HARDWARE
+    STOP_SESSION_RESULT_SESSION_NOT_STARTED
+    STOP_SESSION_RESULT_COUNT
+End Enum

@@ -1,0 +1,8 @@
+''' <summary>
+''' COUNT is 2, the number of columns above it.
+''' </summary>
+Public Enum TClientControllerHARTInputCSVFileLineColumn
+    CLIENT_CONTROLLER_HART_INPUT_CSV_FILE_LINE_COLUMN_HART_COMMAND = 0
+    CLIENT_CONTROLLER_HART_INPUT_CSV_FILE_LINE_COLUMN_HART_INDEX
+    CLIENT_CONTROLLER_HART_INPUT_CSV_FILE_LINE_COLUMN_COUNT
+End Enum

@@ -1,0 +1,9 @@
+''' <summary>
+''' OK is 0. COUNT is 3, the number of results above it.
+''' </summary>
+Public Enum TDataDescriptorEntryProcessResult
+    DATA_DESCRIPTOR_ENTRY_PROCESS_RESULT_OK = 0
+    DATA_DESCRIPTOR_ENTRY_PROCESS_RESULT_FAILED_PROCESSING
+    DATA_DESCRIPTOR_ENTRY_PROCESS_RESULT_WRONG_ENTRY_TYPE
+    DATA_DESCRIPTOR_ENTRY_PROCESS_RESULT_COUNT
+End Enum

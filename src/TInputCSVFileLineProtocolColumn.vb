@@ -1,0 +1,10 @@
+''' <summary>
+''' Four members, matching the four parameter columns each protocol has in TInputCSVFileLineColumn.
+''' </summary>
+Public Enum TInputCSVFileLineProtocolColumn
+    INPUT_CSV_FILE_LINE_PROTOCOL_COLUMN_UNIQUE_PARAMETER_1 = 0
+    INPUT_CSV_FILE_LINE_PROTOCOL_COLUMN_UNIQUE_PARAMETER_2
+    INPUT_CSV_FILE_LINE_PROTOCOL_COLUMN_DATA_FIELD
+    INPUT_CSV_FILE_LINE_PROTOCOL_COLUMN_DATA_DESCRIPTOR
+    INPUT_CSV_FILE_LINE_PROTOCOL_COLUMN_COUNT
+End Enum

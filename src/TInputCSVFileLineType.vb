@@ -1,0 +1,10 @@
+''' <summary>
+''' UNKNOWN is 3. COUNT is 4, the number of line types.
+''' </summary>
+Public Enum TInputCSVFileLineType
+    INPUT_CSV_FILE_LINE_TYPE_HEADER_LINE = 0
+    INPUT_CSV_FILE_LINE_TYPE_TEST_LINE
+    INPUT_CSV_FILE_LINE_TYPE_COMMENT_LINE
+    INPUT_CSV_FILE_LINE_TYPE_UNKNOWN
+    INPUT_CSV_FILE_LINE_TYPE_COUNT
+End Enum
