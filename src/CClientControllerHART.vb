@@ -107,14 +107,14 @@ Public Class CClientControllerHART
         Call outputControlArray.outputTextBox.AddMessage(actionString)
 
         Try
-            ' WRITE rebuilds the request from dataField. APPEND sends without copying new data in.
+            ' WRITE rebuilds the request from dataField. WRITE_LAST sends without copying new data in.
             ' All read-like types send only the optional index byte.
             Select Case inputCSVFileLine.inputCSVFileTestLineTestType.testStepType
                 Case TTestStepType.TEST_STEP_TYPE_WRITE
                     hartError = ProcessWriteCommand(hartInputCSVFileUniqueProtocolData, dataDescriptor, dataField, messageBuffer, True)
-                Case TTestStepType.TEST_STEP_TYPE_CAPTURE, TTestStepType.TEST_STEP_TYPE_VERIFY, TTestStepType.TEST_STEP_TYPE_READ, TTestStepType.TEST_STEP_TYPE_POLL
+                Case TTestStepType.TEST_STEP_TYPE_COMPARE_DIRECT, TTestStepType.TEST_STEP_TYPE_COMPARE_PREDEFINED, TTestStepType.TEST_STEP_TYPE_READ, TTestStepType.TEST_STEP_TYPE_COMPARE_DATA_MODIFIER
                     hartError = ProcessReadCommand(hartInputCSVFileUniqueProtocolData, dataDescriptor, dataField, messageBuffer)
-                Case TTestStepType.TEST_STEP_TYPE_APPEND
+                Case TTestStepType.TEST_STEP_TYPE_WRITE_LAST
                     hartError = ProcessWriteCommand(hartInputCSVFileUniqueProtocolData, dataDescriptor, dataField, messageBuffer, False)
             End Select
         Catch
@@ -150,7 +150,7 @@ Public Class CClientControllerHART
         Dim clientControllerHARTInputCSVParser As CClientControllerHARTInputCSVParser
 
         clientControllerHARTInputCSVParser = New CClientControllerHARTInputCSVParser()
-        Call clientControllerHARTInputCSVParser.CheckUniqueTestData(inputCSVFile, outputControlArray, internalClientControllerId)
+        CheckUniqueTestData = clientControllerHARTInputCSVParser.CheckUniqueTestData(inputCSVFile, outputControlArray, internalClientControllerId)
 
     End Function
 

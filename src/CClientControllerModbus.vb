@@ -7,8 +7,8 @@ Public Class CClientControllerModbus
 
     Public Function ConfigureControllerData(ByRef portList As CPortList) As Boolean Implements CClientController.ConfigureControllerData
 
-        ' The dialog edits clientControllerModbusData in place and is given the port list to
-        ' choose from.
+        ' The dialog edits a copy of clientControllerModbusData, copies it back on OK, and is
+        ' given the port list to choose from.
         Dim modbusConfigurationDialog As New CClientControllerModbusDialog(clientControllerModbusData, portList)
         modbusConfigurationDialog.ShowDialog()
 
@@ -86,12 +86,12 @@ Public Class CClientControllerModbus
         Try
             ' Step types not listed here leave errorCode at 0.
             Select Case inputCSVFileLine.inputCSVFileTestLineTestType.testStepType
-                Case TTestStepType.TEST_STEP_TYPE_DATA_COMMAND
+                Case TTestStepType.TEST_STEP_TYPE_WRITE
                     ' Full data command: the buffer is reloaded from dataField before sending.
                     errorCode = ProcessWriteCommand(inputCSVFileUniqueProtocolData, dataDescriptor, dataField, outputControlArray, True, messageBuffer)
-                Case TTestStepType.TEST_STEP_TYPE_DATA_READ, TTestStepType.TEST_STEP_TYPE_COMPARE_DATA_LOOP_FOREVER, TTestStepType.TEST_STEP_TYPE_COMPARE_DATA_STAY_TRUE, TTestStepType.TEST_STEP_TYPE_COMPARE_DATA_WAIT_FOR_TRUE
+                Case TTestStepType.TEST_STEP_TYPE_READ, TTestStepType.TEST_STEP_TYPE_COMPARE_DIRECT, TTestStepType.TEST_STEP_TYPE_COMPARE_PREDEFINED, TTestStepType.TEST_STEP_TYPE_COMPARE_DATA_MODIFIER
                     errorCode = ProcessReadCommand(inputCSVFileUniqueProtocolData, dataDescriptor, messageBuffer, outputControlArray)
-                Case TTestStepType.TEST_STEP_TYPE_PARTIAL_DATA_COMMAND
+                Case TTestStepType.TEST_STEP_TYPE_WRITE_LAST
                     ' Partial command: sends what the message buffer already holds, without
                     ' reloading it from dataField.
                     errorCode = ProcessWriteCommand(inputCSVFileUniqueProtocolData, dataDescriptor, dataField, outputControlArray, False, messageBuffer)
@@ -118,6 +118,9 @@ Public Class CClientControllerModbus
     End Function
 
     Public Function CheckUniqueTestData(ByRef inputCSVFile As CInputCSVFile, ByRef outputControlArray As COutputControlArray) As Boolean Implements CClientController.CheckUniqueTestData
+
+        Dim modbusInputCSVParser As New CClientControllerModbusInputCSVParser
+        CheckUniqueTestData = modbusInputCSVParser.CheckUniqueTestData(inputCSVFile, outputControlArray, internalClientControllerId)
 
     End Function
 

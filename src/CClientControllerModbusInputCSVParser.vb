@@ -14,5 +14,11 @@ Public Class CClientControllerModbusInputCSVParser
 
     Public Function CheckUniqueTestData(ByRef inputCSVFile As CInputCSVFile, ByRef outputControlArray As COutputControlArray, ByVal clientControllerId As TClientControllerId) As Boolean
 
+        ' And, not AndAlso, so both columns are reported.
+        CheckUniqueTestData = inputCSVFile.CheckUniqueProtocolColumn(clientControllerId, TClientControllerModbusInputCSVFileLineColumn.CLIENT_CONTROLLER_MODBUS_INPUT_CSV_FILE_LINE_COLUMN_MODBUS_COMMAND, _
+                                                                     CLIENT_CONTROLLER_MODBUS_CLIENT_NAME, CLIENT_CONTROLLER_MODBUS_COLUMN_0, CLIENT_CONTROLLER_MODBUS_INPUT_CSV_PARSER_MAX_COMMAND_NUMBER, False, outputControlArray) And _
+                              inputCSVFile.CheckUniqueProtocolColumn(clientControllerId, TClientControllerModbusInputCSVFileLineColumn.CLIENT_CONTROLLER_MODBUS_INPUT_CSV_FILE_LINE_COLUMN_MODBUS_REGISTER, _
+                                                                     CLIENT_CONTROLLER_MODBUS_CLIENT_NAME, CLIENT_CONTROLLER_MODBUS_COLUMN_1, CLIENT_CONTROLLER_MODBUS_INPUT_CSV_PARSER_MAX_REGISTER_NUMBER, False, outputControlArray)
+
     End Function
 End Class

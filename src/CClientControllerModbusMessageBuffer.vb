@@ -111,7 +111,7 @@ Public Class CClientControllerModbusMessageBuffer
                     Dim shortValue As UShort = CUShort(dataFieldItem)
                     Add16Bit(shortValue)
                     dataFieldItem = CStr(shortValue)
-                Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_FLOAT
+                Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TFLOAT
                     Dim singleValue As Single = CSng(dataFieldItem)
                     AddSingle(singleValue, modbusWordOrderSettings)
                     dataFieldItem = CStr(singleValue)
@@ -119,7 +119,7 @@ Public Class CClientControllerModbusMessageBuffer
                     Dim integerValue As UInteger = CUInt(dataFieldItem)
                     Add32Bit(integerValue, modbusWordOrderSettings)
                     dataFieldItem = CStr(integerValue)
-                Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_DOUBLE
+                Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TDOUBLE
                     Dim doubleValue As Double = CDbl(dataFieldItem)
                     AddDouble(doubleValue, modbusWordOrderSettings)
                     dataFieldItem = CStr(doubleValue)
@@ -351,9 +351,9 @@ Public Class CClientControllerModbusMessageBuffer
                 messageBuffer.Add16BitToMessageBuffer(Get16Bit(modbusWordOrderSettings))
             Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TUSIGN32
                 messageBuffer.Add32BitToMessageBuffer(Get32Bit(modbusWordOrderSettings))
-            Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_FLOAT
+            Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TFLOAT
                 messageBuffer.AddSingleToMessageBuffer(GetSingle(modbusWordOrderSettings))
-            Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_DOUBLE
+            Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TDOUBLE
                 messageBuffer.AddDoubleToMessageBuffer(GetDouble(modbusWordOrderSettings))
         End Select
     End Sub

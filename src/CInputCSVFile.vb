@@ -43,6 +43,40 @@ Public Class CInputCSVFile
         ' The slot is kept and counted even when the check returned False.
         inputCSVFileTestLineCount = inputCSVFileTestLineCount + 1
     End Function
+    ''' <summary>
+    ''' Checks one of a protocol's two unique columns on every test line where that protocol has a
+    ''' data descriptor or data: a whole number from 0 to maxValue, or blank where canBeBlank. Each
+    ''' fault adds one red line, worded like CInputCSVFileLine.CheckWholeNumberColumn's messages.
+    ''' </summary>
+    Public Function CheckUniqueProtocolColumn(ByVal clientControllerId As TClientControllerId, ByVal column As Integer, ByRef clientControllerName As String, ByRef clientControllerNameColumn As String, ByVal maxValue As Integer, ByVal canBeBlank As Boolean, ByRef outputControlArray As COutputControlArray) As Boolean
+        Dim i As Integer
+        Dim columnText As String
+        Dim columnValue As Integer
+        Dim faultText As String
+
+        CheckUniqueProtocolColumn = True
+        For i = 0 To inputCSVFileTestLineCount - 1
+            With inputCSVFileTestLines(i)
+                If .inputCSVFileTestLineDataDescriptor(clientControllerId).dataDescriptorCount > 0 Or .inputCSVFileTestLineData(clientControllerId).dataFieldEntryCount > 0 Then
+                    columnText = .inputCSVFileTestLineUniqueProtocolData(clientControllerId).inputCSVFileUniqueProtocolData(column)
+                    faultText = ""
+                    If columnText = "" Then
+                        If Not canBeBlank Then faultText = " column contains no data."
+                    ElseIf columnText.Contains(".") Then
+                        faultText = " column contains floating point data."
+                    ElseIf Not Integer.TryParse(columnText, columnValue) Then
+                        faultText = " column contains invalid data."
+                    ElseIf columnValue < 0 Or columnValue > maxValue Then
+                        faultText = " column contains an invalid value."
+                    End If
+                    If faultText <> "" Then
+                        outputControlArray.outputTextBox.AddErrorMessage(clientControllerName & " test line " & .inputCSVFileTestLineSourceLineNumber.ToString & " " & clientControllerNameColumn & faultText)
+                        CheckUniqueProtocolColumn = False
+                    End If
+                End If
+            End With
+        Next i
+    End Function
     Public Sub RemoveAll()
         inputCSVFileHeaderLine = New CInputCSVFileHeaderLine
 

@@ -107,9 +107,10 @@ Public Class COutputTextBox
         outputTextBox.Select(outputTextBoxIndex, windowsNewLine.Length)
 
         outputTextBox.SelectionColor = textColour
-        ' RichTextBox stores CR LF as a single character, so the index advances by length minus
-        ' one. For example, "OK" plus CR LF is 4 characters but occupies 3.
-        outputTextBoxIndex = outputTextBoxIndex + windowsNewLine.Length - 1
+        ' Lines are always added at the end, so the next one goes after the text now held. A
+        ' RichTextBox on Windows keeps CR LF as one character and here as two, and TextLength
+        ' counts whichever it keeps.
+        outputTextBoxIndex = outputTextBox.TextLength
         outputTextBox.ScrollToCaret()
 
     End Sub

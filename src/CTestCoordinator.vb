@@ -348,9 +348,9 @@ Public Class CTestCoordinator
         Next clientControllerId
 
         Select Case inputCSVFileTestLine.inputCSVFileTestLineTestType.testStepType
-            ' Write and slave-write steps are logged the same way, as the values each client holds
+            ' Write and Write Last steps are logged the same way, as the values each client holds
             ' after the step.
-            Case TTestStepType.TEST_STEP_TYPE_WRITE, TTestStepType.TEST_STEP_TYPE_SLAVE_WRITE
+            Case TTestStepType.TEST_STEP_TYPE_WRITE, TTestStepType.TEST_STEP_TYPE_WRITE_LAST
                 ProcessWriteTestResults(inputCSVFileHeaderLine, inputCSVFileTestLine, _
                                 clientControllerMessageBuffer, clientControllerDataDescriptor, _
                                 outputControlArray, errorText, clientControllerTestStepResults)
