@@ -202,8 +202,8 @@ Public Class CClientControllerModbusMessageBuffer
             bufferModbusActiveX.MessageBuffer(bufferIndex + 1) = bytes(7)
             bufferModbusActiveX.MessageBuffer(bufferIndex + 2) = bytes(4)
             bufferModbusActiveX.MessageBuffer(bufferIndex + 3) = bytes(5)
-            bufferModbusActiveX.MessageBuffer(bufferIndex + 4) = bytes(3)
-            bufferModbusActiveX.MessageBuffer(bufferIndex + 5) = bytes(2)
+            bufferModbusActiveX.MessageBuffer(bufferIndex + 4) = bytes(2)
+            bufferModbusActiveX.MessageBuffer(bufferIndex + 5) = bytes(3)
             bufferModbusActiveX.MessageBuffer(bufferIndex + 6) = bytes(0)
             bufferModbusActiveX.MessageBuffer(bufferIndex + 7) = bytes(1)
         Else

@@ -90,6 +90,9 @@ Public Class CInputCSVParser
             ExtractInputCSVFileComments(inputCSVFileColumns, inputCSVFile)
             ' Add the test steps
             If Not ExtractInputCSVFileTestSteps(inputCSVFileColumns, inputCSVFile, outputControlArray) Then inputCSVParserResult = TInputCSVParserResult.INPUT_CSV_PARSER_RESULT_MISSING_DATA
+            ' Each client that the header names checks its own command, register, slot or index
+            ' columns.
+            If Not CheckClientsUniqueTestData(inputCSVFile, outputControlArray, clientControllerList) Then inputCSVParserResult = TInputCSVParserResult.INPUT_CSV_PARSER_RESULT_MISSING_DATA
         End If
         Return inputCSVParserResult
 
@@ -239,6 +242,24 @@ Public Class CInputCSVParser
         Next i
 
     End Sub
+
+    Private Function CheckClientsUniqueTestData(ByRef inputCSVFile As CInputCSVFile, _
+                                                ByRef outputControlArray As COutputControlArray, _
+                                                ByRef clientControllerList As CClientControllerList) As Boolean
+
+        Dim i As Integer
+        Dim clientController As CClientController = Nothing
+        Dim allUniqueTestDataOK As Boolean = True
+
+        For i = 0 To inputCSVFile.inputCSVFileHeaderLine.clientCount - 1
+            If clientControllerList.GetClientControllerByName(inputCSVFile.inputCSVFileHeaderLine.clientNames(i), clientController) Then
+                If Not clientController.CheckUniqueTestData(inputCSVFile, outputControlArray) Then allUniqueTestDataOK = False
+            End If
+        Next i
+
+        Return allUniqueTestDataOK
+
+    End Function
 
     Private Function ExtractInputCSVFileTestSteps(ByRef inputCSVFileLines() As CInputCSVFileLine, _
                                                   ByRef inputCSVFile As CInputCSVFile, _

@@ -134,20 +134,19 @@ Public Class COutputTextBox
         outputTextBoxIndex = 0
     End Sub
     ''' <summary>
-    ''' Colours are saved in a temporary copy before the font changes and are then reapplied one
-    ''' character at a time, so the cost grows with the length of the log.
+    ''' Colours are saved one character at a time before the font changes and are then reapplied,
+    ''' so the cost grows with the length of the log. They are read from the box itself, because a
+    ''' copy made through RTF may count a line end as one character where the box counts two.
     ''' </summary>
     Public Sub SetFontSize(ByVal fontSize As Double)
-        Dim toCopy As RichTextBox
+        Dim colours(outputTextBox.TextLength) As System.Drawing.Color
         Dim i As Integer
         Dim currentFont As System.Drawing.Font
 
-        toCopy = New RichTextBox
-
-        toCopy.SelectAll() 'hc
-        outputTextBox.SelectAll() 'tovc
-
-        toCopy.SelectedRtf = outputTextBox.SelectedRtf
+        For i = 0 To outputTextBox.Text.Length - 1
+            outputTextBox.Select(i, 1)
+            colours(i) = outputTextBox.SelectionColor
+        Next
 
         currentFont = outputTextBox.Font
 
@@ -155,8 +154,7 @@ Public Class COutputTextBox
 
         For i = 0 To outputTextBox.Text.Length - 1
             outputTextBox.Select(i, 1)
-            toCopy.Select(i, 1)
-            outputTextBox.SelectionColor = toCopy.SelectionColor
+            outputTextBox.SelectionColor = colours(i)
         Next
 
     End Sub

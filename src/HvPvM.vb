@@ -56,6 +56,7 @@ Public Class HvPvM
         Dim fileOpenFileDialog As New OpenFileDialog
         Dim fileOpenRetVal As DialogResult
         Dim parseResult As TInputCSVParserResult
+        Dim inputCSVParserAnnouncer As New CInputCSVParserAnnouncer
 
         ' The parsed file content is cleared before the dialog opens, so cancelling the dialog
         ' still drops the previously loaded project.
@@ -72,6 +73,8 @@ Public Class HvPvM
             projectData.projectPath = fileOpenFileDialog.FileName.Remove(fileOpenFileDialog.FileName.Length - fileOpenFileDialog.SafeFileName.Length)
 
             parseResult = inputCSVParser.OpenInputCSVFile(projectData, inputCSVFile, outputControlArray, clientControllerList)
+            ' A failed parse is told in a warning box as well as in its red lines.
+            inputCSVParserAnnouncer.Announce(parseResult)
             ' The Configure menu is rebuilt only after a successful parse. A failed parse leaves
             ' the menu as it was.
             If parseResult = TInputCSVParserResult.INPUT_CSV_PARSER_RESULT_OK Then
@@ -222,6 +225,10 @@ Public Class HvPvM
         ' Load fires after the constructor, so outputTextBox already exists here.
         outputTextBox.Clear()
         outputTextBox.AddMessage("HvPvM ready . . . .")
+        ' The form is scaled to its font before Load, and under Mono its controls are scaled after
+        ' the resize that placed them, so they are placed again for the scaled size.
+        SetButtonsPosition()
+        SetOutputTextBoxPosition()
 
     End Sub
 

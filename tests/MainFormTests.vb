@@ -9,12 +9,130 @@ Public Class MainFormTests
     End Sub
 
     <Fact>
-    Public Sub StartRunsEveryStepOnBothClientsAndSavesTheLog()
+    Public Sub OpenFindsEachProtocolAndNamesTheClientsInTheConfigureMenu()
         Using mainForm As Global.HvPvM.HvPvM = OpenMainForm()
             Assert.Equal(TInputCSVParserResult.INPUT_CSV_PARSER_RESULT_OK, OpenScript(mainForm, ExampleScript()))
+            Assert.Contains("Found 10 lines, checking columns . . . . .", OutputText(mainForm))
+            Assert.Contains("HART protocol test found.", OutputText(mainForm))
+            Assert.Contains("Modbus protocol test found.", OutputText(mainForm))
+            Assert.True(mainForm.ConfigureToolStripMenuItem.Enabled)
+            Assert.Equal("HART", mainForm.ConfigureClientController1ToolStripMenuItem.Text)
+            Assert.Equal("Modbus", mainForm.ConfigureClientController2ToolStripMenuItem.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub StartRunsEveryStepOnBothClientsAndSavesTheLog()
+        Using mainForm As Global.HvPvM.HvPvM = OpenMainForm()
+            OpenScript(mainForm, ExampleScript())
             ConfigureBothClients(mainForm)
-            Dim logPath As String = RunTest(mainForm)
-            Console.WriteLine(mainForm.hVpMTextBoxOutput.Text)
+            Assert.Empty(RunTest(mainForm))
+
+            Dim output As String = OutputText(mainForm)
+            Assert.StartsWith("HvPvM test script.csv started at ", output)
+            Assert.Contains("HART protocol specified as protocol 1.", output)
+            Assert.Contains("Word order: IEEE Normal", output)
+            Assert.Contains("// Write a set point and a limit to both devices, read them back and compare them", output)
+            Assert.Contains("(1) Modbus wrote type TFLOAT with value = 25.5", output)
+            Assert.Contains("(1) HART read type TFLOAT with value = 25.5", output)
+            Assert.Equal(3, Text.RegularExpressions.Regex.Matches(output, "Compare Direct OK").Count)
+            Assert.Equal(4, Text.RegularExpressions.Regex.Matches(output, "Compare Predefined OK").Count)
+            Assert.Contains("HART bit number 2 with value 1" & vbLf & "Bit compare OK", output)
+            ' Write Last sends again what the last write left in each client's buffer.
+            Assert.EndsWith("Test step 7 for parameter Status" & vbLf & "HART sending command 131" & vbLf & _
+                            "Modbus sending command 16 - writing 2 registers starting from index 200" & vbLf & _
+                            "(0) HART wrote type TUSIGN16 with value = 5" & vbLf & "(1) HART wrote type TUSIGN16 with value = 7" & vbLf & _
+                            "(2) HART wrote type TUSIGN16 with value = 1234" & vbLf & "(0) Modbus wrote type TUSIGN16 with value = 1" & vbLf & _
+                            "(1) Modbus wrote type TUSIGN16 with value = 7" & vbLf, output)
+            Assert.DoesNotContain("failed", output)
+            Assert.Equal(Color.Green, LineColour(mainForm, "Bit compare OK"))
+
+            Using savedLog As New RichTextBox
+                savedLog.LoadFile(LogPath(mainForm))
+                Assert.Equal(OutputText(mainForm).TrimEnd(), savedLog.Text.TrimEnd())
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FailingStepsAndDeviceErrorsAreLoggedInRed()
+        Using mainForm As Global.HvPvM.HvPvM = OpenMainForm()
+            OpenScript(mainForm, WriteScript( _
+                "Parameter Name;Test Step Type;HART Command;HART Index;HART Data;HART Data Descriptor;Modbus Command;Modbus Register;Modbus Data;Modbus Data Descriptor", _
+                "Limit;Write;130;1;10;TUSIGN16,1;16;100;10;TUSIGN16,1", _
+                "Limit;Compare Predefined;130;1;11;TUSIGN16,1;3;100;10;TUSIGN16,1", _
+                "Limit;Read;130;2;;TUSIGN16,1;3;65535;;TUSIGN16,2"))
+            ConfigureBothClients(mainForm)
+            RunTest(mainForm)
+
+            Assert.Contains("Predefined value = 11" & vbLf & "HART read type TUSIGN16 with value 10" & vbLf & "Compare Predefined failed" & vbLf & _
+                            "Predefined value = 10" & vbLf & "Modbus read type TUSIGN16 with value 10" & vbLf & "Compare Predefined OK", OutputText(mainForm))
+            Assert.Equal(Color.Red, LineColour(mainForm, "Compare Predefined failed"))
+            Assert.Equal(Color.Red, LineColour(mainForm, "HART error - Invalid selection"))
+            Assert.Equal(Color.Red, LineColour(mainForm, "Modbus error - Exception code 2 - Illegal Data Address"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub StartUnconfiguredWarnsRunsNoStepAndSavesTheLog()
+        Using mainForm As Global.HvPvM.HvPvM = OpenMainForm()
+            OpenScript(mainForm, ExampleScript())
+            Assert.Equal(New String() {"HART is not configured.", "Modbus is not configured.", "HART session not started.", "Modbus session not started."}, RunTest(mainForm).ToArray())
+            Assert.DoesNotContain("Test step", OutputText(mainForm))
+            Assert.True(IO.File.Exists(LogPath(mainForm)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub StopCancelsTheRunStopsTheSessionsAndSavesTheLog()
+        Dim scriptLines As New List(Of String)(IO.File.ReadAllText("example.csv").TrimEnd().Split(New String() {vbCrLf}, StringSplitOptions.None))
+        For i As Integer = 1 To 50
+            scriptLines.Add("Set point and limit;Read;130;1;;TUSIGN16,1,TFLOAT,1;3;100;;TUSIGN16,1,TFLOAT,1")
+        Next i
+        Using mainForm As Global.HvPvM.HvPvM = OpenMainForm()
+            OpenScript(mainForm, WriteScript(scriptLines.ToArray()))
+            ConfigureBothClients(mainForm)
+            mainForm.hvPvMMainFormStartButton.PerformClick()
+            PumpUntil(Function() mainForm.projectData.testRunning)
+            mainForm.hvPvMMainFormStopButton.PerformClick()
+            PumpUntil(Function() IO.File.Exists(LogPath(mainForm)) AndAlso Not mainForm.projectData.testRunning)
+
+            Assert.Matches("HvPvM test script.csv cancelled at .*\n=+\n$", OutputText(mainForm))
+            Assert.DoesNotContain("Test step 50 ", OutputText(mainForm))
+            Assert.Equal(TStartSessionResult.START_SESSION_RESULT_OK, mainForm.clientControllerHART.StartSession())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FontSizeRedrawsTheOutputAndKeepsItsColours()
+        Using mainForm As Global.HvPvM.HvPvM = OpenMainForm()
+            mainForm.outputTextBox.AddErrorMessage("Compare Direct failed")
+            mainForm.outputTextBox.AddPassMessage("Compare Direct OK")
+            mainForm.FontSize20ToolStripMenuItem.PerformClick()
+            Assert.Equal(20.0F, mainForm.hVpMTextBoxOutput.Font.Size)
+            Assert.Equal(Color.Red, LineColour(mainForm, "Compare Direct failed"))
+            Assert.Equal(Color.Green, LineColour(mainForm, "Compare Direct OK"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ResizeMovesTheButtonsAndTheOutputBoxWithTheForm()
+        Using mainForm As Global.HvPvM.HvPvM = OpenMainForm()
+            Dim stopLeft As Integer = mainForm.hvPvMMainFormStopButton.Left
+            Dim startTop As Integer = mainForm.hvPvMMainFormStartButton.Top
+            Dim outputWidth As Integer = mainForm.hVpMTextBoxOutput.Width
+            mainForm.Size = New Size(mainForm.Width + 100, mainForm.Height + 50)
+            Assert.Equal(stopLeft + 100, mainForm.hvPvMMainFormStopButton.Left)
+            Assert.Equal(startTop + 50, mainForm.hvPvMMainFormStartButton.Top)
+            Assert.Equal(outputWidth + 100, mainForm.hVpMTextBoxOutput.Width)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ExitClosesTheProgram()
+        Using mainForm As Global.HvPvM.HvPvM = OpenMainForm()
+            mainForm.FileExitToolStripMenuItem.PerformClick()
+            Assert.True(mainForm.IsDisposed)
         End Using
     End Sub
 

@@ -90,13 +90,57 @@ Friend Module TestHelpers
     End Sub
 
     ''' <summary>
-    ''' Presses Start and waits until the run has saved its log beside the script.
+    ''' Presses Start and pumps until the run has saved its log beside the script. Warning boxes
+    ''' that the run shows are closed as a user would close them, and their texts returned.
     ''' </summary>
-    Friend Function RunTest(ByVal mainForm As Global.HvPvM.HvPvM) As String
-        Dim logPath As String = mainForm.projectData.projectPath & IO.Path.GetFileNameWithoutExtension(mainForm.projectData.projectFileName) & ".rtf"
+    Friend Function RunTest(ByVal mainForm As Global.HvPvM.HvPvM) As List(Of String)
+        Dim warnings As New List(Of String)
+        Dim closedBoxes As New List(Of Form)
         mainForm.hvPvMMainFormStartButton.PerformClick()
-        PumpUntil(Function() IO.File.Exists(logPath) AndAlso Not mainForm.projectData.testRunning)
-        Return logPath
+        PumpUntil(Function()
+                      For Each box As Form In Application.OpenForms.Cast(Of Form).ToList()
+                          If box IsNot mainForm AndAlso box.Visible AndAlso Not closedBoxes.Contains(box) Then
+                              closedBoxes.Add(box)
+                              warnings.Add(CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box)))
+                              box.Invoke(New MethodInvoker(AddressOf box.Close))
+                          End If
+                      Next
+                      Return IO.File.Exists(LogPath(mainForm)) AndAlso Not mainForm.projectData.testRunning
+                  End Function)
+        Return warnings
+    End Function
+
+    Friend Function LogPath(ByVal mainForm As Global.HvPvM.HvPvM) As String
+        Return mainForm.projectData.projectPath & IO.Path.GetFileNameWithoutExtension(mainForm.projectData.projectFileName) & ".rtf"
+    End Function
+
+    Friend Function OutputText(ByVal mainForm As Global.HvPvM.HvPvM) As String
+        ' The box keeps each line's CR LF, which the tests match as LF.
+        Return mainForm.hVpMTextBoxOutput.Text.Replace(vbCrLf, vbLf)
+    End Function
+
+    ''' <summary>
+    ''' The colour of the first output line that holds the text.
+    ''' </summary>
+    Friend Function LineColour(ByVal mainForm As Global.HvPvM.HvPvM, ByVal lineText As String) As Color
+        mainForm.hVpMTextBoxOutput.Select(mainForm.hVpMTextBoxOutput.Text.IndexOf(lineText), 1)
+        Return mainForm.hVpMTextBoxOutput.SelectionColor
+    End Function
+
+    ''' <summary>
+    ''' Runs one test line of the open script on the client through ProcessTestStep, as the
+    ''' coordinator does, and returns the coordinator's buffer ready to read.
+    ''' </summary>
+    Friend Function RunStep(ByVal mainForm As Global.HvPvM.HvPvM, ByVal client As CClientController, ByVal testLineIndex As Integer) As CTestCoordinatorMessageBuffer
+        Dim testLine As CInputCSVFileTestLine = mainForm.inputCSVFile.inputCSVFileTestLines(testLineIndex)
+        Dim messageBuffer As New CTestCoordinatorMessageBuffer
+        Dim errorText As String = Nothing
+
+        Assert.Equal(TTestStepResult.TEST_STEP_RESULT_OK, client.ProcessTestStep(testLine, testLine.inputCSVFileTestLineDataDescriptor(client.clientControllerId), _
+                                                                                  testLine.inputCSVFileTestLineData(client.clientControllerId), messageBuffer, _
+                                                                                  mainForm.outputControlArray, errorText))
+        messageBuffer.bufferIndex = 0
+        Return messageBuffer
     End Function
 
 End Module
