@@ -76,7 +76,7 @@ Friend Module TestHelpers
 
     Friend Sub SelectInDialog(ByVal dialog As Form, ByVal comboBoxName As String, ByVal itemText As String)
         Dim comboBox As ComboBox = CType(dialog.Controls.Find(comboBoxName, True)(0), ComboBox)
-        comboBox.SelectedIndex = comboBox.Items.IndexOf(itemText)
+        comboBox.SelectedIndex = comboBox.Items.Cast(Of Object).Select(Function(item) item.ToString).ToList().IndexOf(itemText)
     End Sub
 
     ''' <summary>
