@@ -29,6 +29,7 @@ Partial Class CClientControllerHARTDialog
         '
         'hARTDialogComPortLabel
         '
+        Me.hARTDialogComPortLabel.AutoSize = True
         Me.hARTDialogComPortLabel.Location = New System.Drawing.Point(12, 15)
         Me.hARTDialogComPortLabel.Name = "hARTDialogComPortLabel"
         Me.hARTDialogComPortLabel.Size = New System.Drawing.Size(90, 13)
@@ -44,6 +45,7 @@ Partial Class CClientControllerHARTDialog
         '
         'hARTDialogAddressLabel
         '
+        Me.hARTDialogAddressLabel.AutoSize = True
         Me.hARTDialogAddressLabel.Location = New System.Drawing.Point(12, 42)
         Me.hARTDialogAddressLabel.Name = "hARTDialogAddressLabel"
         Me.hARTDialogAddressLabel.Size = New System.Drawing.Size(90, 13)
@@ -77,6 +79,8 @@ Partial Class CClientControllerHARTDialog
         '
         'CClientControllerHARTDialog
         '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.AcceptButton = Me.hARTDialogOKButton
         Me.CancelButton = Me.hARTDialogCancelButton
         Me.ClientSize = New System.Drawing.Size(224, 110)

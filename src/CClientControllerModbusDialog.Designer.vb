@@ -37,6 +37,7 @@ Partial Class CClientControllerModbusDialog
         '
         'modbusDialogComPortLabel
         '
+        Me.modbusDialogComPortLabel.AutoSize = True
         Me.modbusDialogComPortLabel.Location = New System.Drawing.Point(12, 15)
         Me.modbusDialogComPortLabel.Name = "modbusDialogComPortLabel"
         Me.modbusDialogComPortLabel.Size = New System.Drawing.Size(90, 13)
@@ -52,6 +53,7 @@ Partial Class CClientControllerModbusDialog
         '
         'modbusDialogBaudRateLabel
         '
+        Me.modbusDialogBaudRateLabel.AutoSize = True
         Me.modbusDialogBaudRateLabel.Location = New System.Drawing.Point(12, 42)
         Me.modbusDialogBaudRateLabel.Name = "modbusDialogBaudRateLabel"
         Me.modbusDialogBaudRateLabel.Size = New System.Drawing.Size(90, 13)
@@ -67,6 +69,7 @@ Partial Class CClientControllerModbusDialog
         '
         'modbusDialogParityLabel
         '
+        Me.modbusDialogParityLabel.AutoSize = True
         Me.modbusDialogParityLabel.Location = New System.Drawing.Point(12, 69)
         Me.modbusDialogParityLabel.Name = "modbusDialogParityLabel"
         Me.modbusDialogParityLabel.Size = New System.Drawing.Size(90, 13)
@@ -82,6 +85,7 @@ Partial Class CClientControllerModbusDialog
         '
         'modbusDialogStopBitsLabel
         '
+        Me.modbusDialogStopBitsLabel.AutoSize = True
         Me.modbusDialogStopBitsLabel.Location = New System.Drawing.Point(12, 96)
         Me.modbusDialogStopBitsLabel.Name = "modbusDialogStopBitsLabel"
         Me.modbusDialogStopBitsLabel.Size = New System.Drawing.Size(90, 13)
@@ -97,6 +101,7 @@ Partial Class CClientControllerModbusDialog
         '
         'modbusDialogWordOrderLabel
         '
+        Me.modbusDialogWordOrderLabel.AutoSize = True
         Me.modbusDialogWordOrderLabel.Location = New System.Drawing.Point(12, 123)
         Me.modbusDialogWordOrderLabel.Name = "modbusDialogWordOrderLabel"
         Me.modbusDialogWordOrderLabel.Size = New System.Drawing.Size(90, 13)
@@ -112,6 +117,7 @@ Partial Class CClientControllerModbusDialog
         '
         'modbusDialogAddressLabel
         '
+        Me.modbusDialogAddressLabel.AutoSize = True
         Me.modbusDialogAddressLabel.Location = New System.Drawing.Point(12, 150)
         Me.modbusDialogAddressLabel.Name = "modbusDialogAddressLabel"
         Me.modbusDialogAddressLabel.Size = New System.Drawing.Size(90, 13)
@@ -145,6 +151,8 @@ Partial Class CClientControllerModbusDialog
         '
         'CClientControllerModbusDialog
         '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.AcceptButton = Me.modbusDialogOKButton
         Me.CancelButton = Me.modbusDialogCancelButton
         Me.ClientSize = New System.Drawing.Size(224, 218)

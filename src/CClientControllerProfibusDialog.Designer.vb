@@ -29,6 +29,7 @@ Partial Class CClientControllerProfibusDialog
         '
         'profibusDialogComPortLabel
         '
+        Me.profibusDialogComPortLabel.AutoSize = True
         Me.profibusDialogComPortLabel.Location = New System.Drawing.Point(12, 15)
         Me.profibusDialogComPortLabel.Name = "profibusDialogComPortLabel"
         Me.profibusDialogComPortLabel.Size = New System.Drawing.Size(90, 13)
@@ -44,6 +45,7 @@ Partial Class CClientControllerProfibusDialog
         '
         'profibusDialogBaudRateLabel
         '
+        Me.profibusDialogBaudRateLabel.AutoSize = True
         Me.profibusDialogBaudRateLabel.Location = New System.Drawing.Point(12, 42)
         Me.profibusDialogBaudRateLabel.Name = "profibusDialogBaudRateLabel"
         Me.profibusDialogBaudRateLabel.Size = New System.Drawing.Size(90, 13)
@@ -77,6 +79,8 @@ Partial Class CClientControllerProfibusDialog
         '
         'CClientControllerProfibusDialog
         '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.AcceptButton = Me.profibusDialogOKButton
         Me.CancelButton = Me.profibusDialogCancelButton
         Me.ClientSize = New System.Drawing.Size(224, 110)
