@@ -32,11 +32,12 @@ Public Class MainFormTests
             Assert.StartsWith("HvPvM test script.csv started at ", output)
             Assert.Contains("HART protocol specified as protocol 1.", output)
             Assert.Contains("Word order: IEEE Normal", output)
-            Assert.Contains("// Write a set point and a limit to both devices, read them back and compare them", output)
+            Assert.Contains("// Write a set point, a limit and a total to both devices, read them back and compare them", output)
             Assert.Contains("(1) Modbus wrote type TFLOAT with value = 25.5", output)
             Assert.Contains("(1) HART read type TFLOAT with value = 25.5", output)
-            Assert.Equal(3, Text.RegularExpressions.Regex.Matches(output, "Compare Direct OK").Count)
-            Assert.Equal(4, Text.RegularExpressions.Regex.Matches(output, "Compare Predefined OK").Count)
+            Assert.Contains("(2) Modbus read type TDOUBLE with value = 1234.5678", output)
+            Assert.Equal(4, Text.RegularExpressions.Regex.Matches(output, "Compare Direct OK").Count)
+            Assert.Equal(6, Text.RegularExpressions.Regex.Matches(output, "Compare Predefined OK").Count)
             Assert.Contains("HART bit number 2 with value 1" & vbLf & "Bit compare OK", output)
             ' Write Last sends again what the last write left in each client's buffer.
             Assert.EndsWith("Test step 7 for parameter Status" & vbLf & "HART sending command 131" & vbLf & _
@@ -87,7 +88,7 @@ Public Class MainFormTests
     Public Sub StopCancelsTheRunStopsTheSessionsAndSavesTheLog()
         Dim scriptLines As New List(Of String)(IO.File.ReadAllText("example.csv").TrimEnd().Split(New String() {vbCrLf}, StringSplitOptions.None))
         For i As Integer = 1 To 50
-            scriptLines.Add("Set point and limit;Read;130;1;;TUSIGN16,1,TFLOAT,1;3;100;;TUSIGN16,1,TFLOAT,1")
+            scriptLines.Add("Set point;Read;130;1;;TUSIGN16,1;3;100;;TUSIGN16,1")
         Next i
         Using mainForm As Global.HvPvM.HvPvM = OpenMainForm()
             OpenScript(mainForm, WriteScript(scriptLines.ToArray()))
