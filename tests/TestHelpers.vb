@@ -1,5 +1,3 @@
-Imports System.Reflection
-
 ' The tests share one message loop and one registry, so they run one at a time.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
