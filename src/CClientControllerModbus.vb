@@ -238,7 +238,7 @@ Public Class CClientControllerModbus
 
             If useNewBuffer Then
                 ' Loads dataField into the message buffer using the configured word order.
-                modbusActiveXMessageBuffer.TransferContentIn(dataDescriptor, dataField, clientControllerModbusData.wordOrdering)
+                modbusActiveXMessageBuffer.TransferContentIn(dataDescriptor, dataField, clientControllerModbusData.wordOrdering, isCoilCommand)
             End If
             Select Case modbusCommandNumber
 

@@ -33,10 +33,10 @@ Public Class CClientControllerModbusMessageBuffer
             For dataDescriptorDataTypeCount = 0 To dataDescriptor.dataDescriptorItems(dataDescriptorItem).dataDescriptorDataTypeCount - 1 ' -1 for counter
                 'actual values
                 If isCoilCommand And dataDescriptor.dataDescriptorItems(dataDescriptorItem).dataDescriptorDataType = TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TUSIGN8 Then ' exception for coilcommands
-                    GetCoilBytes()
+                    messageBuffer.Add8BitToMessageBuffer(GetCoilBytes())
                 ElseIf dataDescriptor.dataDescriptorItems(dataDescriptorItem).dataDescriptorDataType = TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_COIL Then
-                    ' The loop counter is the bit position inside the byte at bufferCoilIndex.
-                    ' CByte limits it to 255.
+                    ' The loop counter is the coil number, read from the bytes that start at
+                    ' bufferCoilIndex. CByte limits it to 255.
                     GetValues(dataDescriptor.dataDescriptorItems(dataDescriptorItem).dataDescriptorDataType, messageBuffer, CByte(dataDescriptorDataTypeCount))
                 Else
                     GetValue(dataDescriptor.dataDescriptorItems(dataDescriptorItem).dataDescriptorDataType, messageBuffer, modbusWordOrderSettings)
@@ -45,7 +45,7 @@ Public Class CClientControllerModbusMessageBuffer
 
         Next dataDescriptorItem
     End Sub
-    Public Sub TransferContentIn(ByRef dataDescriptor As CDataDescriptor, ByRef dataField As CDataField, modbusWordOrderSettings As TClientControllerModbusWordOrderSettings)
+    Public Sub TransferContentIn(ByRef dataDescriptor As CDataDescriptor, ByRef dataField As CDataField, modbusWordOrderSettings As TClientControllerModbusWordOrderSettings, isCoilCommand As Boolean)
         Dim dataDescriptorItem As Integer
         Dim dataDescriptorDataTypeCount As Integer
         Dim positionCounter As Integer = 0
@@ -60,7 +60,11 @@ Public Class CClientControllerModbusMessageBuffer
                 If Not (dataDescriptor.dataDescriptorItems(dataDescriptorItem).dataDescriptorDataType = TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_COIL) Then
                     For dataDescriptorDataTypeCount = 0 To dataDescriptor.dataDescriptorItems(dataDescriptorItem).dataDescriptorDataTypeCount - 1 ' -1 for counter
                         'actual values
-                        AddValue(dataField.dataFieldEntries(positionCounter).dataFieldEntryText, dataDescriptor.dataDescriptorItems(dataDescriptorItem).dataDescriptorDataType, modbusWordOrderSettings)
+                        If isCoilCommand And dataDescriptor.dataDescriptorItems(dataDescriptorItem).dataDescriptorDataType = TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TUSIGN8 Then ' exception for coilcommands: one byte of 8 coils
+                            AddValue(dataField.dataFieldEntries(positionCounter).dataFieldEntryText, TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_COIL, modbusWordOrderSettings)
+                        Else
+                            AddValue(dataField.dataFieldEntries(positionCounter).dataFieldEntryText, dataDescriptor.dataDescriptorItems(dataDescriptorItem).dataDescriptorDataType, modbusWordOrderSettings)
+                        End If
                         positionCounter += 1
                     Next dataDescriptorDataTypeCount
                 Else
@@ -387,9 +391,10 @@ Public Class CClientControllerModbusMessageBuffer
     End Function
     Private Function GetCoils(counter As Byte) As Byte ' returns value for counter 
         Dim coilValue As Byte
-        coilValue = bufferModbusActiveX.MessageBuffer(bufferCoilIndex)
+        ' Coil n is bit n Mod 8 of byte n \ 8.
+        coilValue = bufferModbusActiveX.MessageBuffer(bufferCoilIndex + counter \ 8)
         ' Example: byte 5 (binary 101) gives 1 for counter 0 and counter 2, and 0 for counter 1.
-        If (coilValue And (1 << (counter))) = 0 Then
+        If (coilValue And (1 << (counter Mod 8))) = 0 Then
             coilValue = 0
         Else
             coilValue = 1

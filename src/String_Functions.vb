@@ -59,7 +59,7 @@ Module String_Functions
         Try
             Select Case dataDescriptorDataType
                 Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TUSIGN8, TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TUSIGN16, TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TUSIGN32, _
-                        TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TFLOAT, TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TDOUBLE, TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TBOOLEAN
+                        TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TFLOAT, TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TDOUBLE, TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_COIL
                     ' Non-numeric text throws and ends as INVALID_DATA. Text beyond the Double
                     ' range, such as "403.40282347e+7890", also throws, so it is INVALID_DATA
                     ' rather than OUT_OF_RANGE. CDbl reads the text using the current culture's
@@ -86,7 +86,7 @@ Module String_Functions
                     If (averageDouble > 255) Or (averageDouble < -128) Then
                         returnValue = TStringFunctionsResult.STRING_FUNCTIONS_RESULT_OUT_OF_RANGE
                     End If
-                Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TBOOLEAN
+                Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_COIL
                     ' "1.0" also passes, since only the numeric value is compared.
                     If (averageDouble <> 1) And (averageDouble <> 0) Then
                         returnValue = TStringFunctionsResult.STRING_FUNCTIONS_RESULT_OUT_OF_RANGE

@@ -21,6 +21,26 @@ Public Class ModbusClientTests
     End Sub
 
     <Fact>
+    Public Sub CoilCommandsWriteAndCompareMoreThanEightCoilsAndEightCoilsForEachByte()
+        Using mainForm As Global.HvPvM.HvPvM = OpenMainForm()
+            Assert.Equal(TInputCSVParserResult.INPUT_CSV_PARSER_RESULT_OK, OpenScript(mainForm, WriteScript( _
+                "Parameter Name;Test Step Type;HART Command;HART Index;HART Data;HART Data Descriptor;Modbus Command;Modbus Register;Modbus Data;Modbus Data Descriptor", _
+                "Coils;Write;160;;1,1,0,1,1,1,1,1,1,1;TUSIGN8,10;15;50;1,1,0,1,1,1,1,1,1,1;TCOIL,10", _
+                "Coils;Compare Predefined;160;;1,1,0,1,1,1,1,1,1,1;TUSIGN8,10;1;50;1,1,0,1,1,1,1,1,1,1;TCOIL,10", _
+                "Bytes;Write;170;;5,3;TUSIGN8,2;15;30;5,3;TUSIGN8,2", _
+                "Bytes;Compare Predefined;170;;5,3;TUSIGN8,2;1;30;5,3;TUSIGN8,2")))
+            ConfigureBothClients(mainForm)
+            RunTest(mainForm)
+
+            Dim output As String = OutputText(mainForm)
+            Assert.Contains("Modbus sending command 15 - writing 16 coils starting from index 30", output)
+            Assert.Contains("(1) Modbus wrote type TUSIGN8 with value = 3", output)
+            Assert.Equal(24, Text.RegularExpressions.Regex.Matches(output, "Compare Predefined OK").Count)
+            Assert.DoesNotContain("failed", output)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ReversedWordOrderWritesAndReadsFloatAndUnsigned32Unchanged()
         Using mainForm As Global.HvPvM.HvPvM = OpenMainForm()
             Dim modbus As CClientControllerModbus = mainForm.clientControllerModbus

@@ -42,13 +42,15 @@ Public Class ProfibusClientTests
     End Sub
 
     <Fact>
-    Public Sub OpenRefusesAModbusRegisterAndAProfibusSlotOutOfRange()
+    Public Sub OpenRefusesAModbusRegisterOrCoilValueAndAProfibusSlotOutOfRange()
         Using mainForm As Global.HvPvM.HvPvM = OpenMainForm()
             Assert.Equal(TInputCSVParserResult.INPUT_CSV_PARSER_RESULT_MISSING_DATA, OpenScript(mainForm, WriteScript( _
                 "Parameter Name;Test Step Type;Modbus Command;Modbus Register;Modbus Data;Modbus Data Descriptor;Profibus Slot;Profibus Index;Profibus Data;Profibus Data Descriptor", _
-                "Level;Read;3;70000;;TUSIGN16,1;999;1;;TUSIGN16,1")))
+                "Level;Read;3;70000;;TUSIGN16,1;999;1;;TUSIGN16,1", _
+                "Pump;Write;5;20;2;TCOIL,1;3;7;1;TUSIGN8,1")))
             Assert.Contains("Modbus test line 2 Modbus Register column contains an invalid value.", OutputText(mainForm))
             Assert.Contains("Profibus test line 2 Profibus Slot column contains an invalid value.", OutputText(mainForm))
+            Assert.Contains("The data specified on line 3 for data descriptor element 1 and sub-element 1 for protocol Modbus is incompatible.", OutputText(mainForm))
         End Using
     End Sub
 
