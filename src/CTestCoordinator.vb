@@ -851,9 +851,8 @@ Public Class CTestCoordinator
                        (clientSkip(0) = True And clientSkip(1) = False) Then
                         For clientControllerId = 0 To 1
                             If clientSkip(clientControllerId) = False Then
-                                ' The value count is taken from client 0's entry even when client
-                                ' 0 is the one skipping.
-                                For dataFieldEntryIndex = 0 To clientControllerDataDescriptor(0).dataDescriptorItems(dataDescriptorIndex).dataDescriptorDataTypeCount - 1
+                                ' The value count is taken from this client's own entry.
+                                For dataFieldEntryIndex = 0 To clientControllerDataDescriptor(clientControllerId).dataDescriptorItems(dataDescriptorIndex).dataDescriptorDataTypeCount - 1
 
                                     ' Place values in buffer
                                     clientControllerMessageBuffer(clientControllerId).GetTypeValue( _

@@ -75,6 +75,42 @@ Public Class MainFormTests
     End Sub
 
     <Fact>
+    Public Sub EqualNegativeFloatsCompareOKAndOneOutsideTheBandFails()
+        Using mainForm As Global.HvPvM.HvPvM = OpenMainForm()
+            OpenScript(mainForm, WriteScript( _
+                "Parameter Name;Test Step Type;HART Command;HART Index;HART Data;HART Data Descriptor;Modbus Command;Modbus Register;Modbus Data;Modbus Data Descriptor", _
+                "Totals;Write;162;4;70000,-2.5,-3.75;TUSIGN32,1,TFLOAT,1,TDOUBLE,1;16;400;70000,-2.5,-3.75;TUSIGN32,1,TFLOAT,1,TDOUBLE,1", _
+                "Totals;Compare Direct;162;4;;TUSIGN32,1,TFLOAT,1,TDOUBLE,1;3;400;;TUSIGN32,1,TFLOAT,1,TDOUBLE,1", _
+                "Totals;Compare Predefined;162;4;70000,-2.5,-3.8;TUSIGN32,1,TFLOAT,1,TDOUBLE,1;3;400;70000,-2.5,-3.75;TUSIGN32,1,TFLOAT,1,TDOUBLE,1"))
+            ConfigureBothClients(mainForm)
+            RunTest(mainForm)
+
+            Dim output As String = OutputText(mainForm)
+            Assert.Equal(3, Text.RegularExpressions.Regex.Matches(output, "Compare Direct OK").Count)
+            Assert.Equal(5, Text.RegularExpressions.Regex.Matches(output, "Compare Predefined OK").Count)
+            Assert.Single(Text.RegularExpressions.Regex.Matches(output, "failed"))
+            Assert.Contains("Predefined value = -3.8" & vbLf & "HART read type TDOUBLE with value -3.75" & vbLf & "Compare Predefined failed", output)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ASkipOnTheFirstProtocolsSideDropsTheSecondProtocolsValues()
+        Using mainForm As Global.HvPvM.HvPvM = OpenMainForm()
+            OpenScript(mainForm, WriteScript( _
+                "Parameter Name;Test Step Type;HART Command;HART Index;HART Data;HART Data Descriptor;Modbus Command;Modbus Register;Modbus Data;Modbus Data Descriptor", _
+                "Mix;Write;172;;22,33;TUSIGN16,2;16;600;11,22,33;TUSIGN16,3", _
+                "Mix;Compare Data Modifier;172;;;*,*,TUSIGN16,1,TUSIGN16,1;3;600;;TUSIGN16,1,TUSIGN16,1,TUSIGN16,1"))
+            ConfigureBothClients(mainForm)
+            RunTest(mainForm)
+
+            Dim output As String = OutputText(mainForm)
+            Assert.Contains("Modbus read type TUSIGN16 with value = 33", output)
+            Assert.Equal(2, Text.RegularExpressions.Regex.Matches(output, "Compare Direct OK").Count)
+            Assert.DoesNotContain("failed", output)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub StartUnconfiguredWarnsRunsNoStepAndSavesTheLog()
         Using mainForm As Global.HvPvM.HvPvM = OpenMainForm()
             OpenScript(mainForm, ExampleScript())
