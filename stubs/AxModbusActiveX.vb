@@ -107,6 +107,11 @@ Namespace AxModbusActiveXLib
             End If
         End Function
 
+        ' A driver has nothing to show while the program runs, so the control starts hidden.
+        Public Sub New()
+            Visible = False
+        End Sub
+
         Public Sub BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit
         End Sub
 
