@@ -1,6 +1,5 @@
 ''' <summary>
-''' Call AddInputCSVFileHeaderLine once per instance. clientCount only grows, and a third found
-''' client would write past clientNames(1).
+''' Call AddInputCSVFileHeaderLine once per instance. clientCount only grows.
 ''' </summary>
 Public Class CInputCSVFileHeaderLine
     Public clientNames(1) As String
@@ -44,8 +43,8 @@ Public Class CInputCSVFileHeaderLine
             outputString = "No valid test types found."
             outputControlArray.outputTextBox.AddErrorMessage(outputString)
         ElseIf clientCount = 2 Then
-            ' clientNames is filled in the order clients are found. The same client matching both
-            ' column blocks gives equal names here.
+            ' clientNames is indexed by ID. The same client matching both column blocks gives
+            ' equal names here.
             If clientNames(0) = clientNames(1) Then
                 outputString = "Duplicate test types found, can't compare results from the same source."
                 outputControlArray.outputTextBox.AddErrorMessage(outputString)
@@ -99,9 +98,9 @@ Public Class CInputCSVFileHeaderLine
         If clientId < 2 Then
             clientInUse(clientId) = True
 
-            ' clientInUse is indexed by ID, while clientNames is packed in find order. For
-            ' example, if only ID_2 is found, its name goes in clientNames(0).
-            clientNames(clientCount) = clientName
+            ' clientInUse and clientNames are both indexed by ID. For example, if only ID_2 is
+            ' found, its name goes in clientNames(1) and clientNames(0) stays empty.
+            clientNames(clientId) = clientName
             clientCount = clientCount + 1
         End If
     End Sub

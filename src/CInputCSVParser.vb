@@ -251,8 +251,8 @@ Public Class CInputCSVParser
         Dim clientController As CClientController = Nothing
         Dim allUniqueTestDataOK As Boolean = True
 
-        For i = 0 To inputCSVFile.inputCSVFileHeaderLine.clientCount - 1
-            If clientControllerList.GetClientControllerByName(inputCSVFile.inputCSVFileHeaderLine.clientNames(i), clientController) Then
+        For i = 0 To 1
+            If inputCSVFile.inputCSVFileHeaderLine.clientInUse(i) AndAlso clientControllerList.GetClientControllerByName(inputCSVFile.inputCSVFileHeaderLine.clientNames(i), clientController) Then
                 If Not clientController.CheckUniqueTestData(inputCSVFile, outputControlArray) Then allUniqueTestDataOK = False
             End If
         Next i

@@ -189,9 +189,9 @@ Public Class HvPvM
             MenuStrip1.Items(1).Enabled = True
             'Configure menu Client Controller 1 name
             ConfigureClientController1ToolStripMenuItem.Visible = True
-            ' Safe only because clientCount is at least 1 here. Index 1 below needs clientCount
-            ' above 1, and any clients past the second get no menu entry.
-            ConfigureClientController1ToolStripMenuItem.Text = inputCSVFile.inputCSVFileHeaderLine.clientNames(0)
+            ' clientNames is indexed by ID, so with one client in use item 1 takes the name of
+            ' whichever ID is in use. Item 2 needs clientCount above 1, when both IDs are in use.
+            ConfigureClientController1ToolStripMenuItem.Text = inputCSVFile.inputCSVFileHeaderLine.clientNames(If(inputCSVFile.inputCSVFileHeaderLine.clientInUse(0), 0, 1))
 
             If inputCSVFile.inputCSVFileHeaderLine.clientCount > 1 Then
                 'Configure menu Client Controller 2 name

@@ -111,6 +111,23 @@ Public Class MainFormTests
     End Sub
 
     <Fact>
+    Public Sub AOneProtocolScriptInTheSecondColumnBlockRunsOnThatClient()
+        Using mainForm As Global.HvPvM.HvPvM = OpenMainForm()
+            OpenScript(mainForm, WriteScript( _
+                "Parameter Name;Test Step Type;;;;;Modbus Command;Modbus Register;Modbus Data;Modbus Data Descriptor", _
+                "Level;Write;;;;;16;100;250,7;TUSIGN16,2", _
+                "Level;Read;;;;;3;100;;TUSIGN16,2", _
+                "Level;Compare Predefined;;;;;3;100;250,7;TUSIGN16,2"))
+            AnswerNextDialog(Sub(dialog) Return, True)
+            mainForm.ConfigureClientController1ToolStripMenuItem.PerformClick()
+            Assert.Empty(RunTest(mainForm))
+
+            Assert.Contains("(1) Modbus read type TUSIGN16 with value = 7", OutputText(mainForm))
+            Assert.Equal(2, Text.RegularExpressions.Regex.Matches(OutputText(mainForm), "Compare Predefined OK").Count)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub StartUnconfiguredWarnsRunsNoStepAndSavesTheLog()
         Using mainForm As Global.HvPvM.HvPvM = OpenMainForm()
             OpenScript(mainForm, ExampleScript())
