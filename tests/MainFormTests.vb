@@ -146,9 +146,12 @@ Public Class MainFormTests
         Using mainForm As Global.HvPvM.HvPvM = OpenMainForm()
             OpenScript(mainForm, WriteScript(scriptLines.ToArray()))
             ConfigureBothClients(mainForm)
+            ' Stop is pressed from the message loop as soon as the first step is logged, so it
+            ' lands while the run is under way however fast the steps go.
+            AddHandler mainForm.hVpMTextBoxOutput.TextChanged, Sub()
+                                                                   If mainForm.hVpMTextBoxOutput.Text.Contains("Test step 1 ") Then mainForm.hvPvMMainFormStopButton.PerformClick()
+                                                               End Sub
             mainForm.hvPvMMainFormStartButton.PerformClick()
-            PumpUntil(Function() mainForm.projectData.testRunning)
-            mainForm.hvPvMMainFormStopButton.PerformClick()
             PumpUntil(Function() IO.File.Exists(LogPath(mainForm)) AndAlso Not mainForm.projectData.testRunning)
 
             Assert.Matches("HvPvM test script.csv cancelled at .*\n=+\n$", OutputText(mainForm))
