@@ -69,7 +69,8 @@ Public Class CDataDescriptor
         processResult = IsSkipTypeDataDescriptorEntry(descriptorEntryLine, outputControlArray, descriptorLineNumber, dataDescriptorEntry)
         ' Order matters: each recogniser returns WRONG_ENTRY_TYPE only when the pair is not its
         ' kind. IsNormalTypeDataDescriptorEntry never returns it, so it must stay last as the
-        ' catch-all. Any FAILED_PROCESSING result stops the chain, and the entry is not added.
+        ' catch-all. Any FAILED_PROCESSING result stops the chain, and the entry is not added and
+        ' fails.
         If processResult = TDataDescriptorEntryProcessResult.DATA_DESCRIPTOR_ENTRY_PROCESS_RESULT_WRONG_ENTRY_TYPE Then processResult = IsStartLeftTypeDataDescriptorEntry(descriptorEntryLine, outputControlArray, descriptorLineNumber, dataDescriptorEntry)
         If processResult = TDataDescriptorEntryProcessResult.DATA_DESCRIPTOR_ENTRY_PROCESS_RESULT_WRONG_ENTRY_TYPE Then processResult = IsStartRightTypeDataDescriptorEntry(descriptorEntryLine, outputControlArray, descriptorLineNumber, dataDescriptorEntry)
         If processResult = TDataDescriptorEntryProcessResult.DATA_DESCRIPTOR_ENTRY_PROCESS_RESULT_WRONG_ENTRY_TYPE Then processResult = IsBitTypeDataDescriptorEntry(descriptorEntryLine, outputControlArray, descriptorLineNumber, dataDescriptorEntry)
@@ -83,6 +84,8 @@ Public Class CDataDescriptor
                 AddDescriptorEntry(dataDescriptorEntry)
                 CheckAndAddDescriptorEntry = True
             End If
+        Else
+            CheckAndAddDescriptorEntry = False
         End If
     End Function
     Private Sub AddDescriptorEntry(ByVal dataDescriptorEntry As CDataDescriptorEntry)
@@ -109,9 +112,8 @@ Public Class CDataDescriptor
         GetDataDescriptorRegisterLength = 0
         ' A descriptor that starts with a coil reports only that entry's count as its register
         ' length, and all later entries are ignored. The coil type itself has no size in the type
-        ' tables. Item 0 is read before the count is looked at, so at least one entry must have
-        ' been added.
-        If dataDescriptorItems(0).dataDescriptorDataType = TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_COIL Then
+        ' tables. An empty descriptor has no item 0 and gives 0.
+        If dataDescriptorCount > 0 AndAlso dataDescriptorItems(0).dataDescriptorDataType = TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_COIL Then
             GetDataDescriptorRegisterLength = dataDescriptorItems(0).dataDescriptorDataTypeCount
         Else
             ' For example, TUSIGN32 x 3 and TUSIGN8 x 2 give 3*2 + 2*1 = 8 registers. The same
@@ -258,7 +260,7 @@ Public Class CDataDescriptor
         Dim entryText As String
         Dim bitNumberText As String
         Dim bitNumber As Byte
-        Dim modifierOpcode As Byte
+        Dim modifierOpcode As Integer
         Dim bitTestingOk As Boolean = True
 
         ' Assume failure of entry recognition and processing
@@ -288,8 +290,8 @@ Public Class CDataDescriptor
                 If bitTestingOk = False Then
                     If GetCountInformationForDataDescriptorEntry(dataDescriptorEntryLine, outputControlArray, lineNumber, dataDescriptorEntry) = True Then
                         ' A bit entry must have a count of exactly 1. Any other count leaves the
-                        ' result at FAILED_PROCESSING, and the entry is dropped.
-                        modifierOpcode = CByte(dataDescriptorEntryLine(1))
+                        ' result at FAILED_PROCESSING, and the entry fails.
+                        modifierOpcode = CInt(dataDescriptorEntryLine(1))
                         If modifierOpcode = 1 Then
                             ' The type lookup reads element 0, so it is replaced with the type
                             ' name that followed the bit number.

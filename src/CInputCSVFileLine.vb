@@ -94,9 +94,9 @@ Public Class CInputCSVFileLine
                     CheckWholeNumberColumn = True
                 End If
             Else
-                ' Val reads only the leading number and ignores the rest. For example, "12ab"
-                ' gives 12 and "ab" gives 0, and both can pass.
-                columnValue = Val(protocolDetails(clientControllerColumn))
+                ' Text that is not a number, such as "12ab" or "ab", throws and is reported by
+                ' the Catch below.
+                columnValue = CDbl(protocolDetails(clientControllerColumn))
 
                 ' Only a '.' counts as floating point data.
                 If protocolDetails(clientControllerColumn).Contains(".") Then

@@ -5,7 +5,7 @@ Public Class CInputCSVParser
                                      ByRef outputControlArray As COutputControlArray, _
                                      ByRef clientControllerList As CClientControllerList) As TInputCSVParserResult
 
-        Dim inputCSVFileStream As IO.FileStream
+        Dim inputCSVFileStream As IO.FileStream = Nothing
         Dim inputCSVFileLength As Long
         Dim inputCSVFileBuffer() As Byte
         Dim inputCSVParserResult As TInputCSVParserResult
@@ -33,7 +33,6 @@ Public Class CInputCSVParser
             Else
                 inputCSVParserResult = TInputCSVParserResult.INPUT_CSV_PARSER_RESULT_FILE_EMPTY
             End If
-            inputCSVFileStream.Close()
 
         Catch fileNotFound As IO.FileNotFoundException
             inputCSVParserResult = TInputCSVParserResult.INPUT_CSV_PARSER_RESULT_FILE_NOT_FOUND
@@ -45,6 +44,8 @@ Public Class CInputCSVParser
             outputControlArray.outputTextBox.AddErrorMessage("Input CSV file " & _
                                                              projectData.projectPath & "\" & _
                                                              projectData.projectFileName & " path invalid . . . . .")
+        Finally
+            If inputCSVFileStream IsNot Nothing Then inputCSVFileStream.Close()
         End Try
 
         Return inputCSVParserResult
@@ -123,8 +124,8 @@ Public Class CInputCSVParser
 
         ' Now the tricky bit, extract the lines of text from the string
         i = 0
-        ' Nothing in this function sets a failure result, so it returns OK and the loop stops only
-        ' at the end of the text.
+        ' The loop stops only at the end of the text. Text with no line in it, such as a file of
+        ' line feeds alone, is reported as empty below.
         While i < extractCSVFileResult.Length And inputCSVParserResult = TInputCSVParserResult.INPUT_CSV_PARSER_RESULT_OK
             extractCSVFileLine = ""
             endOfLine = False
@@ -157,6 +158,7 @@ Public Class CInputCSVParser
         End If
 
         outputControlArray.outputTextBox.AddMessage("Found " & inputCSVFileLineCount.ToString & " lines, checking columns . . . . .")
+        If inputCSVFileLineCount = 0 Then inputCSVParserResult = TInputCSVParserResult.INPUT_CSV_PARSER_RESULT_FILE_EMPTY
 
         Return inputCSVParserResult
 

@@ -22,6 +22,19 @@ Public Class MainFormTests
     End Sub
 
     <Fact>
+    Public Sub OpenRefusesABitEntryWhoseCountIsNotOneAndAnUnknownType()
+        Using mainForm As Global.HvPvM.HvPvM = OpenMainForm()
+            For Each descriptor As String In New String() {"BIT02TUSIGN16,2", "BIT02TUSIGN16,300", "TFOO,1"}
+                Assert.Equal(TInputCSVParserResult.INPUT_CSV_PARSER_RESULT_MISSING_DATA, OpenScript(mainForm, WriteScript( _
+                    "Parameter Name;Test Step Type;HART Command;HART Index;HART Data;HART Data Descriptor;Modbus Command;Modbus Register;Modbus Data;Modbus Data Descriptor", _
+                    "Status;Read;131;;;" & descriptor & ";3;200;;TUSIGN16,1")))
+                ' The refused entry leaves the descriptor empty, and an empty descriptor has no registers.
+                Assert.Equal(0, mainForm.inputCSVFile.inputCSVFileTestLines(0).inputCSVFileTestLineDataDescriptor(0).GetDataDescriptorRegisterLength())
+            Next descriptor
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub StartRunsEveryStepOnBothClientsAndSavesTheLog()
         Using mainForm As Global.HvPvM.HvPvM = OpenMainForm()
             OpenScript(mainForm, ExampleScript())
