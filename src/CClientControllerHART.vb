@@ -41,6 +41,7 @@ Public Class CClientControllerHART
         Call hartDialog.ShowDialog()
         ' Fills the summary that GetConfigDetails later copies out.
         Call hartDialog.GetControlSummary(clientControllerHARTConfigDetails)
+        Call hartDialog.Dispose()
     End Function
 
     Public Function StartSession() As TStartSessionResult Implements CClientController.StartSession
@@ -118,6 +119,9 @@ Public Class CClientControllerHART
                     hartError = ProcessWriteCommand(hartInputCSVFileUniqueProtocolData, dataDescriptor, dataField, messageBuffer, False)
             End Select
         Catch
+            ' Test data that does not convert, such as a command that is not a number, fails the step.
+            errorText = "Invalid test data"
+            Return processTestStepResult
         End Try
 
         If hartError <> 0 Then

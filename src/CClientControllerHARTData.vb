@@ -19,7 +19,6 @@ Public Class CClientControllerHARTData
 
     Public Sub GetStoredData(ByRef portList As CPortList)
         Dim registry As CHvPvMRegistry
-        Dim storedComPort As Integer
 
         registry = New CHvPvMRegistry()
         ' The HART key is created first, so the value lookup below runs against an existing key.
@@ -27,11 +26,11 @@ Public Class CClientControllerHARTData
             Call registry.CreateRegistryKey("HART")
         End If
 
-        ' A missing value is created. An existing value is read as a number.
+        ' A missing value is created. An existing value is read as the stored COM port.
         If registry.ValueExists("HART\Com Port") = False Then
             Call registry.CreateRegistryKey("HART\Com Port")
         Else
-            storedComPort = registry.ReadNumericValueKey("HART\Com Port")
+            hARTComPort = registry.ReadNumericValueKey("HART\Com Port")
         End If
 
     End Sub

@@ -38,6 +38,7 @@ Public Class CClientControllerList
             ReDim Preserve clientList(clientCount)
             clientList(clientCount) = clientController
             clientCount = clientCount + 1
+            AddClientController = True
         End If
     End Function
     Public Sub New()

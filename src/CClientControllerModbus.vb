@@ -14,6 +14,7 @@ Public Class CClientControllerModbus
 
         ' The dialog summary strings are kept for GetConfigDetails.
         modbusConfigurationDialog.GetControlSummary(clientControllerModbusConfigData)
+        modbusConfigurationDialog.Dispose()
 
         ' Returns False whatever the dialog did.
         ConfigureControllerData = False
@@ -74,8 +75,8 @@ Public Class CClientControllerModbus
     End Function
 
     ''' <summary>
-    ''' Any nonzero device code fills errorText and leaves the result as INVALID_CSV_DATA. Only a
-    ''' code of 0 reports OK.
+    ''' Any nonzero device code fills errorText and leaves the result as INVALID_CSV_DATA, as does
+    ''' test data that does not convert. Only a code of 0 reports OK.
     ''' </summary>
     Public Function ProcessTestStep(ByRef inputCSVFileLine As CInputCSVFileTestLine, ByRef dataDescriptor As CDataDescriptor, ByRef dataField As CDataField, ByRef messageBuffer As CTestCoordinatorMessageBuffer, ByRef outputControlArray As COutputControlArray, ByRef errorText As String) As TTestStepResult Implements CClientController.ProcessTestStep
 
@@ -97,6 +98,8 @@ Public Class CClientControllerModbus
                     errorCode = ProcessWriteCommand(inputCSVFileUniqueProtocolData, dataDescriptor, dataField, outputControlArray, False, messageBuffer)
             End Select
         Catch
+            errorText = "Invalid test data"
+            Exit Function
         End Try
 
         If errorCode <> 0 Then
@@ -206,12 +209,12 @@ Public Class CClientControllerModbus
     End Sub
 
     ''' <summary>
-    ''' Returns the device result code. It stays 0 when the parameters are missing or the command
-    ''' number is not 5, 6, 15 or 16.
+    ''' Returns the device result code. It stays -1, an unknown error, when the parameters are
+    ''' missing or the command number is not 5, 6, 15 or 16.
     ''' </summary>
     Public Function ProcessWriteCommand(ByRef inputCSVFileLine As CInputCSVFileUniqueProtocolData, ByRef dataDescriptor As CDataDescriptor, ByRef dataField As CDataField, ByRef outputControlArray As COutputControlArray, ByVal useNewBuffer As Boolean, ByRef messageBuffer As CTestCoordinatorMessageBuffer) As Integer
 
-        Dim modbusResult As Integer = Nothing
+        Dim modbusResult As Integer = -1
         Dim actionString As String = Nothing
         Dim isCoilCommand As Boolean = False
 
@@ -265,12 +268,12 @@ Public Class CClientControllerModbus
     End Function
 
     ''' <summary>
-    ''' Commands 1 and 2 read coils and 3 and 4 read registers. Returns the device result code, or 0
-    ''' if nothing was sent.
+    ''' Commands 1 and 2 read coils and 3 and 4 read registers. Returns the device result code, or
+    ''' -1, an unknown error, if nothing was sent.
     ''' </summary>
     Public Function ProcessReadCommand(ByRef testStep As CInputCSVFileUniqueProtocolData, ByRef dataDescriptor As CDataDescriptor, ByRef messageBuffer As CTestCoordinatorMessageBuffer, ByRef outputControlArray As COutputControlArray) As Integer
 
-        Dim modbusResult As Integer = Nothing
+        Dim modbusResult As Integer = -1
         Dim actionString As String = Nothing
         Dim isCoilCommand As Boolean = False
 

@@ -11,8 +11,8 @@ Public Class CClientControllerModbusMessageBuffer
     Dim bufferModbusActiveX As AxModbusActiveXLib.AxModbusActiveX
     Dim bufferIndex As Integer
     ''' <summary>
-    ''' This plays two roles. It is a byte offset in AddCoilBit and GetCoils, and a single-bit mask
-    ''' (1, 2, 4 ... 128) in GetCoil. ResetIndexes sets it to 0; the constructor sets it to 1.
+    ''' This plays two roles. It counts the coil bytes that AddCoilBit writes, and is a single-bit
+    ''' mask (1, 2, 4 ... 128) in GetCoil. ResetIndexes sets it to 0; the constructor sets it to 1.
     ''' </summary>
     Dim bufferCoilIndex As Integer
 
@@ -36,7 +36,7 @@ Public Class CClientControllerModbusMessageBuffer
                     messageBuffer.Add8BitToMessageBuffer(GetCoilBytes())
                 ElseIf dataDescriptor.dataDescriptorItems(dataDescriptorItem).dataDescriptorDataType = TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_COIL Then
                     ' The loop counter is the coil number, read from the bytes that start at
-                    ' bufferCoilIndex. CByte limits it to 255.
+                    ' bufferIndex. CByte limits it to 255.
                     GetValues(dataDescriptor.dataDescriptorItems(dataDescriptorItem).dataDescriptorDataType, messageBuffer, CByte(dataDescriptorDataTypeCount))
                 Else
                     GetValue(dataDescriptor.dataDescriptorItems(dataDescriptorItem).dataDescriptorDataType, messageBuffer, modbusWordOrderSettings)
@@ -94,42 +94,37 @@ Public Class CClientControllerModbusMessageBuffer
         Next dataDescriptorItem
     End Sub
     Public Sub AddValue(dataFieldItem As String, dataDescriptorDataType As TDataDescriptorDataType, modbusWordOrderSettings As TClientControllerModbusWordOrderSettings)
-        ' Any conversion failure is swallowed, such as text that is not numeric, 300 for an 8-bit
-        ' value, or empty text for a boolean. Nothing is written and bufferIndex does not move, so
-        ' the next value takes this one's place.
-        Try
-            Select Case dataDescriptorDataType
-                Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TUSIGN8
-                    Dim byteValue As Byte = CByte(dataFieldItem)
-                    Add8Bit(byteValue)
-                    dataFieldItem = CStr(byteValue)
-                Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_COIL
-                    Dim byteValue As Byte = CByte(dataFieldItem)
-                    AddCoilBit(byteValue)
-                    dataFieldItem = CStr(byteValue)
-                Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TBOOLEAN
-                    ' The character code of the first character is stored, so "1" becomes 49, not
-                    ' 1.
-                    Add8Bit(CByte(Asc(dataFieldItem)))
-                Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TUSIGN16
-                    Dim shortValue As UShort = CUShort(dataFieldItem)
-                    Add16Bit(shortValue)
-                    dataFieldItem = CStr(shortValue)
-                Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TFLOAT
-                    Dim singleValue As Single = CSng(dataFieldItem)
-                    AddSingle(singleValue, modbusWordOrderSettings)
-                    dataFieldItem = CStr(singleValue)
-                Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TUSIGN32
-                    Dim integerValue As UInteger = CUInt(dataFieldItem)
-                    Add32Bit(integerValue, modbusWordOrderSettings)
-                    dataFieldItem = CStr(integerValue)
-                Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TDOUBLE
-                    Dim doubleValue As Double = CDbl(dataFieldItem)
-                    AddDouble(doubleValue, modbusWordOrderSettings)
-                    dataFieldItem = CStr(doubleValue)
-            End Select
-        Catch
-        End Try
+        ' A conversion failure, such as text that is not numeric, 300 for an 8-bit value, or empty
+        ' text for a boolean, throws out of this method, so no message is sent with a value missing.
+        Select Case dataDescriptorDataType
+            Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TUSIGN8
+                Dim byteValue As Byte = CByte(dataFieldItem)
+                Add8Bit(byteValue)
+                dataFieldItem = CStr(byteValue)
+            Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_COIL
+                Dim byteValue As Byte = CByte(dataFieldItem)
+                AddCoilBit(byteValue)
+                dataFieldItem = CStr(byteValue)
+            Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TBOOLEAN
+                ' The value itself is stored, so "1" becomes 1.
+                Add8Bit(CByte(dataFieldItem))
+            Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TUSIGN16
+                Dim shortValue As UShort = CUShort(dataFieldItem)
+                Add16Bit(shortValue)
+                dataFieldItem = CStr(shortValue)
+            Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TFLOAT
+                Dim singleValue As Single = CSng(dataFieldItem)
+                AddSingle(singleValue, modbusWordOrderSettings)
+                dataFieldItem = CStr(singleValue)
+            Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TUSIGN32
+                Dim integerValue As UInteger = CUInt(dataFieldItem)
+                Add32Bit(integerValue, modbusWordOrderSettings)
+                dataFieldItem = CStr(integerValue)
+            Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TDOUBLE
+                Dim doubleValue As Double = CDbl(dataFieldItem)
+                AddDouble(doubleValue, modbusWordOrderSettings)
+                dataFieldItem = CStr(doubleValue)
+        End Select
     End Sub
     Public Sub Add8Bit(ByRef value As Byte)
         bufferModbusActiveX.MessageBuffer(bufferIndex) = value
@@ -139,10 +134,8 @@ Public Class CClientControllerModbusMessageBuffer
         bufferIndex = bufferIndex + 2
     End Sub
     Public Sub AddCoilBit(ByRef value As Byte)
+        ' The byte goes at the current offset, after any values added before it.
         bufferModbusActiveX.MessageBuffer(bufferIndex) = value
-        ' The byte goes to both offsets. They are the same position only while both have advanced
-        ' equally since the last reset.
-        bufferModbusActiveX.MessageBuffer(bufferCoilIndex) = value
         bufferIndex = bufferIndex + 1
         bufferCoilIndex = bufferCoilIndex + 1
     End Sub
@@ -391,8 +384,8 @@ Public Class CClientControllerModbusMessageBuffer
     End Function
     Private Function GetCoils(counter As Byte) As Byte ' returns value for counter 
         Dim coilValue As Byte
-        ' Coil n is bit n Mod 8 of byte n \ 8.
-        coilValue = bufferModbusActiveX.MessageBuffer(bufferCoilIndex + counter \ 8)
+        ' Coil n is bit n Mod 8 of byte n \ 8, counted from the current offset.
+        coilValue = bufferModbusActiveX.MessageBuffer(bufferIndex + counter \ 8)
         ' Example: byte 5 (binary 101) gives 1 for counter 0 and counter 2, and 0 for counter 1.
         If (coilValue And (1 << (counter Mod 8))) = 0 Then
             coilValue = 0

@@ -38,6 +38,7 @@ Public Class CClientControllerProfibus
         profibusDialog = New CClientControllerProfibusDialog(clientControllerProfibusData, portList)
         Call profibusDialog.ShowDialog()
         Call profibusDialog.GetControlSummary(clientControllerProfibusConfigDetails)
+        Call profibusDialog.Dispose()
     End Function
 
     ''' <summary>

@@ -88,6 +88,25 @@ Public Class MainFormTests
     End Sub
 
     <Fact>
+    Public Sub StepDataThatDoesNotConvertIsAnErrorOnEachClient()
+        Using mainForm As Global.HvPvM.HvPvM = OpenMainForm()
+            ' A refused script stays loaded, so Start still runs it on clients configured before.
+            OpenScript(mainForm, WriteScript( _
+                "Parameter Name;Test Step Type;HART Command;HART Index;HART Data;HART Data Descriptor;Modbus Command;Modbus Register;Modbus Data;Modbus Data Descriptor", _
+                "Limit;Write;abc;;5;TUSIGN16,1;16;100;abc,7;TUSIGN16,2"))
+            AnswerNextDialog(Sub(dialog) Return, True)
+            mainForm.clientControllerHART.ConfigureControllerData(mainForm.portList)
+            AnswerNextDialog(Sub(dialog) Return, True)
+            mainForm.clientControllerModbus.ConfigureControllerData(mainForm.portList)
+            RunTest(mainForm)
+
+            Assert.Equal(Color.Red, LineColour(mainForm, "HART error - Invalid test data"))
+            Assert.Equal(Color.Red, LineColour(mainForm, "Modbus error - Invalid test data"))
+            Assert.DoesNotContain("wrote", OutputText(mainForm))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub EqualNegativeFloatsCompareOKAndOneOutsideTheBandFails()
         Using mainForm As Global.HvPvM.HvPvM = OpenMainForm()
             OpenScript(mainForm, WriteScript( _

@@ -28,13 +28,17 @@ Public Class ModbusClientTests
                 "Coils;Write;160;;1,1,0,1,1,1,1,1,1,1;TUSIGN8,10;15;50;1,1,0,1,1,1,1,1,1,1;TCOIL,10", _
                 "Coils;Compare Predefined;160;;1,1,0,1,1,1,1,1,1,1;TUSIGN8,10;1;50;1,1,0,1,1,1,1,1,1,1;TCOIL,10", _
                 "Bytes;Write;170;;5,3;TUSIGN8,2;15;30;5,3;TUSIGN8,2", _
-                "Bytes;Compare Predefined;170;;5,3;TUSIGN8,2;1;30;5,3;TUSIGN8,2")))
+                "Bytes;Compare Predefined;170;;5,3;TUSIGN8,2;1;30;5,3;TUSIGN8,2", _
+                "Mixed;Write;180;;7,1,0,1;TUSIGN16,1,TUSIGN8,3;16;300;7,1,0,1;TUSIGN16,1,TCOIL,3")))
             ConfigureBothClients(mainForm)
             RunTest(mainForm)
 
             Dim output As String = OutputText(mainForm)
             Assert.Contains("Modbus sending command 15 - writing 16 coils starting from index 30", output)
             Assert.Contains("(1) Modbus wrote type TUSIGN8 with value = 3", output)
+            ' Coils after a register value leave that value as it was written.
+            Assert.Contains("(0) Modbus wrote type TUSIGN16 with value = 7" & vbLf & "(1) Modbus wrote type TCOIL with value = 1" & vbLf & _
+                            "(2) Modbus wrote type TCOIL with value = 0" & vbLf & "(3) Modbus wrote type TCOIL with value = 1", output)
             Assert.Equal(24, Text.RegularExpressions.Regex.Matches(output, "Compare Predefined OK").Count)
             Assert.DoesNotContain("failed", output)
         End Using

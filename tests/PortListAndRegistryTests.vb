@@ -38,6 +38,7 @@ Public Class PortListAndRegistryTests
             Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\HvPvM\HART\Com Port", True).SetValue("", 7)
             hartData.GetStoredData(New CPortList)
             Assert.Equal(7, registry.ReadNumericValueKey("HART\Com Port"))
+            Assert.Equal(7, hartData.hARTComPort)
         Finally
             Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\HvPvM", False)
         End Try
