@@ -86,7 +86,10 @@ Public Class COutputTextBox
     Public Sub GetContentFromTextBox(ByRef outText As String)
         If outputTextBox.InvokeRequired Then
             Dim getContentDelegate As New DelegatedGetContent(AddressOf GetContent)
-            outputTextBox.Invoke(getContentDelegate, New Object() {outText})
+            ' Invoke writes the by-reference result back into the argument array.
+            Dim getContentArguments() As Object = New Object() {outText}
+            outputTextBox.Invoke(getContentDelegate, getContentArguments)
+            outText = CStr(getContentArguments(0))
         Else
             GetContent(outText)
         End If

@@ -32,6 +32,8 @@ Public Class CTestCoordinator
         testCoordinatorClientControllerList = clientControllerList
         testCoordinatorPortList = portList
         testCoordinatorOutputControlArray = outputControlArray
+        ' Cleared here, not by the worker, so a stop asked for before the worker runs still holds.
+        testStopRequested = False
 
         Dim coordinatorThread As Thread
 
@@ -59,8 +61,6 @@ Public Class CTestCoordinator
         Dim stopTestRequested As Boolean
         Dim inUse As Boolean
         Dim errorText As String = Nothing
-
-        testStopRequested = False
 
         ' Add header text to output 
         testCoordinatorOutputControlArray.outputTextBox.AddHeaderLine(testCoordinatorProjectData)
@@ -295,8 +295,8 @@ Public Class CTestCoordinator
     End Function
 
     ''' <summary>
-    ''' Stops and announces every in-use client, continuing past failures. It returns False if any
-    ''' stop was not OK.
+    ''' Stops and announces every in-use client that was found, continuing past failures. It returns
+    ''' False if any stop was not OK.
     ''' </summary>
     Private Function StopClientControllers(ByRef inputCSVFileHeaderLine As CInputCSVFileHeaderLine, _
                                            ByRef portList As CPortList) As Boolean
@@ -308,7 +308,7 @@ Public Class CTestCoordinator
         result = True
 
         For clientControllerIndex = 0 To 1
-            If inputCSVFileHeaderLine.clientInUse(clientControllerIndex) = True Then
+            If inputCSVFileHeaderLine.clientInUse(clientControllerIndex) = True AndAlso clientControllers(clientControllerIndex) IsNot Nothing Then
                 stopSessionResult = clientControllers(clientControllerIndex).StopSession(portList)
                 stopSessionAnnouncer.Announce(stopSessionResult, clientControllers(clientControllerIndex).clientName)
                 If stopSessionResult <> TStopSessionResult.STOP_SESSION_RESULT_OK Then
@@ -397,9 +397,9 @@ Public Class CTestCoordinator
             ' Process results
             For clientControllerId = 0 To 1
                 ' Numbering restarts at 0 for each client. Each non-string value gets its own
-                ' number.
+                ' number. Only a client in use has a buffer to read.
                 resultNumber = 0
-                If clientControllerDataDescriptor(clientControllerId).dataDescriptorCount > 0 Then
+                If inputCSVFileHeaderLine.clientInUse(clientControllerId) AndAlso clientControllerDataDescriptor(clientControllerId).dataDescriptorCount > 0 Then
                     For dataDescriptorIndex = 0 To clientControllerDataDescriptor(clientControllerId).dataDescriptorCount - 1
                         If clientControllerDataDescriptor(clientControllerId).dataDescriptorItems(dataDescriptorIndex).dataDescriptorDataType = _
                                 TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_STRING Then
@@ -985,8 +985,9 @@ Public Class CTestCoordinator
             ' Process results
             For clientControllerId = 0 To 1
                 ' Numbering restarts at 0 for each client, and only non-string values advance it.
+                ' Only a client in use has a buffer to read.
                 resultNumber = 0
-                If clientControllerDataDescriptor(clientControllerId).dataDescriptorCount > 0 Then
+                If inputCSVFileHeaderLine.clientInUse(clientControllerId) AndAlso clientControllerDataDescriptor(clientControllerId).dataDescriptorCount > 0 Then
                     For dataDescriptorIndex = 0 To clientControllerDataDescriptor(clientControllerId).dataDescriptorCount - 1
                         If clientControllerDataDescriptor(clientControllerId).dataDescriptorItems(dataDescriptorIndex).dataDescriptorDataType = _
                                     TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_STRING Then

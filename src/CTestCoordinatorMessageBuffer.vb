@@ -174,12 +174,14 @@ Public Class CTestCoordinatorMessageBuffer
 
     ''' <summary>
     ''' Self-check that writes ten values and then compares reads against them in the same order.
-    ''' success holds the number of the first read that differs, 1 to 10, and 0 means every read
-    ''' matched. The hex constants are the written decimals: 25 is &amp;H19 and 67 is &amp;H43.
+    ''' It returns the number of the first read that differs, 1 to 10, and 0 when every read
+    ''' matched, and leaves the cursor where it found it. The hex constants are the written
+    ''' decimals: 25 is &amp;H19 and 67 is &amp;H43.
     ''' </summary>
-    Public Sub TestMessageBuffer()
+    Public Function TestMessageBuffer() As Integer
 
         Dim success As Integer = 0
+        Dim startIndex As Integer = bufferIndex
 
         Add8BitToMessageBuffer(CByte(25))
         Add8BitToMessageBuffer(CByte(67))
@@ -191,6 +193,7 @@ Public Class CTestCoordinatorMessageBuffer
         AddSingleToMessageBuffer(CSng(6789.741))
         AddDoubleToMessageBuffer(CDbl(6789.7412))
         AddDoubleToMessageBuffer(CDbl(9182.942))
+        bufferIndex = startIndex
         If (success = 0) Then
             If (Get8BitFromMessageBuffer() <> &H19) Then success = 1
         End If
@@ -214,7 +217,7 @@ Public Class CTestCoordinatorMessageBuffer
             If (GetSingleFromMessageBuffer() <> 75.5) Then success = 7
         End If
         If (success = 0) Then
-            If (GetSingleFromMessageBuffer() <> 6789.7412) Then success = 8
+            If (GetSingleFromMessageBuffer() <> CSng(6789.741)) Then success = 8
         End If
         If (success = 0) Then
             If (GetDoubleFromMessageBuffer() <> 6789.7412) Then success = 9
@@ -222,7 +225,9 @@ Public Class CTestCoordinatorMessageBuffer
         If (success = 0) Then
             If (GetDoubleFromMessageBuffer() <> 9182.942) Then success = 10
         End If
+        bufferIndex = startIndex
 
-    End Sub
+        TestMessageBuffer = success
+    End Function
 
 End Class

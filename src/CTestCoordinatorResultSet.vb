@@ -295,7 +295,7 @@ Public Class CTestCoordinatorResultSet
             UpscaleResults()
             If results(0).dataType <> TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TDOUBLE _
            Or results(1).dataType <> TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TDOUBLE Then
-                testCounter = 7
+                testCounter = 8
             End If
         End If
         'Test UINT8/UINT32

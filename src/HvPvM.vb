@@ -58,6 +58,8 @@ Public Class HvPvM
         Dim parseResult As TInputCSVParserResult
         Dim inputCSVParserAnnouncer As New CInputCSVParserAnnouncer
 
+        ' A running test reads the parsed file content, so nothing is opened until it ends.
+        If projectData.testRunning Then Exit Sub
         ' The parsed file content is cleared before the dialog opens, so cancelling the dialog
         ' still drops the previously loaded project.
         ResetProjectData()

@@ -160,6 +160,23 @@ Public Class MainFormTests
     End Sub
 
     <Fact>
+    Public Sub AOneProtocolScriptRunsWithADescriptorLeftInTheUnusedBlock()
+        Using mainForm As Global.HvPvM.HvPvM = OpenMainForm()
+            ' The script is refused at open but stays loaded, so Start still runs it.
+            OpenScript(mainForm, WriteScript( _
+                "Parameter Name;Test Step Type;HART Command;HART Index;HART Data;HART Data Descriptor;;;;", _
+                "Level;Write;150;;5;TUSIGN16,1;;;;TUSIGN16,1", _
+                "Level;Read;150;;;TUSIGN16,1;;;;TUSIGN16,1"))
+            AnswerNextDialog(Sub(dialog) Return, True)
+            mainForm.clientControllerHART.ConfigureControllerData(mainForm.portList)
+            RunTest(mainForm)
+
+            Assert.Contains("(0) HART wrote type TUSIGN16 with value = 5", OutputText(mainForm))
+            Assert.Contains("(0) HART read type TUSIGN16 with value = 5", OutputText(mainForm))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub StartUnconfiguredWarnsRunsNoStepAndSavesTheLog()
         Using mainForm As Global.HvPvM.HvPvM = OpenMainForm()
             OpenScript(mainForm, ExampleScript())
@@ -179,12 +196,22 @@ Public Class MainFormTests
             OpenScript(mainForm, WriteScript(scriptLines.ToArray()))
             ConfigureBothClients(mainForm)
             ' Stop is pressed from the message loop as soon as the first step is logged, so it
-            ' lands while the run is under way however fast the steps go.
+            ' lands while the run is under way however fast the steps go. File > Open is pressed
+            ' first, and must leave the running script alone.
+            Dim fileOpenPressed As Boolean = False
             AddHandler mainForm.hVpMTextBoxOutput.TextChanged, Sub()
-                                                                   If mainForm.hVpMTextBoxOutput.Text.Contains("Test step 1 ") Then mainForm.hvPvMMainFormStopButton.PerformClick()
+                                                                   If mainForm.hVpMTextBoxOutput.Text.Contains("Test step 1 ") Then
+                                                                       If Not fileOpenPressed Then
+                                                                           fileOpenPressed = True
+                                                                           mainForm.FileOpenToolStripMenuItem.PerformClick()
+                                                                       End If
+                                                                       mainForm.hvPvMMainFormStopButton.PerformClick()
+                                                                   End If
                                                                End Sub
-            mainForm.hvPvMMainFormStartButton.PerformClick()
-            PumpUntil(Function() IO.File.Exists(LogPath(mainForm)) AndAlso Not mainForm.projectData.testRunning)
+            Using cancelFileDialog As Timer = AnswerNextDialog(Sub(dialog) Return, False)
+                mainForm.hvPvMMainFormStartButton.PerformClick()
+                PumpUntil(Function() IO.File.Exists(LogPath(mainForm)) AndAlso Not mainForm.projectData.testRunning)
+            End Using
 
             Assert.Matches("HvPvM test script.csv cancelled at .*\n=+\n$", OutputText(mainForm))
             Assert.DoesNotContain("Test step 50 ", OutputText(mainForm))

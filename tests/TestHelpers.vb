@@ -55,9 +55,10 @@ Friend Module TestHelpers
     End Function
 
     ''' <summary>
-    ''' Answers the next modal dialog that opens: sets it up, then presses OK, or Cancel.
+    ''' Answers the next modal dialog that opens: sets it up, then presses OK, or Cancel. Disposing
+    ''' the timer returned stops the wait for a dialog that did not open.
     ''' </summary>
-    Friend Sub AnswerNextDialog(ByVal setUp As Action(Of Form), ByVal pressOK As Boolean)
+    Friend Function AnswerNextDialog(ByVal setUp As Action(Of Form), ByVal pressOK As Boolean) As Timer
         Dim timer As New Timer With {.Interval = 20}
         AddHandler timer.Tick, Sub()
                                    For Each openForm As Form In Application.OpenForms
@@ -70,7 +71,8 @@ Friend Module TestHelpers
                                    Next
                                End Sub
         timer.Start()
-    End Sub
+        Return timer
+    End Function
 
     Friend Sub SelectInDialog(ByVal dialog As Form, ByVal comboBoxName As String, ByVal itemText As String)
         Dim comboBox As ComboBox = CType(dialog.Controls.Find(comboBoxName, True)(0), ComboBox)
