@@ -258,10 +258,10 @@ Public Class CDataDescriptor
     Private Function IsBitTypeDataDescriptorEntry(ByRef dataDescriptorEntryLine() As String, ByRef outputControlArray As COutputControlArray, ByVal lineNumber As Integer, ByRef dataDescriptorEntry As CDataDescriptorEntry) As TDataDescriptorEntryProcessResult
         ' Check if the given descriptor entry is valid bit Data Profile entry (returns true) otherwise it returns a false
         Dim entryText As String
-        Dim bitNumberText As String
+        Dim typeNameText As String
         Dim bitNumber As Byte
-        Dim modifierOpcode As Integer
-        Dim bitTestingOk As Boolean = True
+        Dim entryCount As Integer
+        Dim bitNumberInvalid As Boolean = True
 
         ' Assume failure of entry recognition and processing
         IsBitTypeDataDescriptorEntry = TDataDescriptorEntryProcessResult.DATA_DESCRIPTOR_ENTRY_PROCESS_RESULT_WRONG_ENTRY_TYPE
@@ -275,27 +275,26 @@ Public Class CDataDescriptor
                 ' The entry text is "BIT", then a two-digit bit number, then the type name. For
                 ' example, "BIT03TUSIGN16" gives bit 3 and type TUSIGN16. Characters 3 and 4 hold
                 ' the bit number, and the type name runs from index 5 on.
-                bitNumberText = entryText.Substring(5, entryText.Length - 5)
+                typeNameText = entryText.Substring(5, entryText.Length - 5)
                 entryText = entryText.Substring(3, 2)
                 If String_Functions_Convert_Text_To_Data(entryText, TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TUSIGN8) = TStringFunctionsResult.STRING_FUNCTIONS_RESULT_OK Then
                     bitNumber = CType(entryText, Byte)
                     ' Bit numbers 0 to 15 are accepted, one bit of a 16-bit register.
                     If bitNumber < 16 Then
                         dataDescriptorEntry.dataDescriptorBitNumber = bitNumber
-                        bitTestingOk = False
+                        bitNumberInvalid = False
                     End If
                 End If
-                ' bitTestingOk works inverted: it becomes False only when the bit number converted
-                ' and is below 16, and False is what lets processing continue.
-                If bitTestingOk = False Then
+                ' bitNumberInvalid becomes False only when the bit number converted and is below 16.
+                If bitNumberInvalid = False Then
                     If GetCountInformationForDataDescriptorEntry(dataDescriptorEntryLine, outputControlArray, lineNumber, dataDescriptorEntry) = True Then
                         ' A bit entry must have a count of exactly 1. Any other count leaves the
                         ' result at FAILED_PROCESSING, and the entry fails.
-                        modifierOpcode = CInt(dataDescriptorEntryLine(1))
-                        If modifierOpcode = 1 Then
+                        entryCount = CInt(dataDescriptorEntryLine(1))
+                        If entryCount = 1 Then
                             ' The type lookup reads element 0, so it is replaced with the type
                             ' name that followed the bit number.
-                            dataDescriptorEntryLine(0) = bitNumberText
+                            dataDescriptorEntryLine(0) = typeNameText
                             If GetTypeInformationForDataDescriptorEntry(dataDescriptorEntryLine, outputControlArray, lineNumber, dataDescriptorEntry) = True Then
                                 IsBitTypeDataDescriptorEntry = TDataDescriptorEntryProcessResult.DATA_DESCRIPTOR_ENTRY_PROCESS_RESULT_OK
                                 dataDescriptorEntry.dataDescriptorOperation = TDataDescriptorOperation.DATA_DESCRIPTOR_OPERATION_BIT

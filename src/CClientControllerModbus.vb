@@ -183,7 +183,7 @@ Public Class CClientControllerModbus
         Dim i As Integer
         Dim j As Integer
         Dim currentByte As Byte
-        Dim bitPosition As Integer
+        Dim bitMask As Integer
         Dim bitSet As Boolean
 
         Dim outByteBufferIndex As Integer
@@ -194,8 +194,8 @@ Public Class CClientControllerModbus
             currentByte = modbusActiveX.MessageBuffer(CType(i, Byte))
 
             For j = 0 To 7
-                bitPosition = 1 << j
-                bitSet = (currentByte And bitPosition)
+                bitMask = 1 << j
+                bitSet = (currentByte And bitMask)
                 If bitSet Then
                     outByteBuffer(outByteBufferIndex) = 1
                 Else

@@ -10,16 +10,16 @@ Public Class COutputTextBox
     ''' cleared.
     ''' </summary>
     Private outputTextBoxIndex As Integer
-    Private lastTextAdded As String
+    Private lastErrorMessage As String
 
     Private Delegate Sub DelegatedClear()
     Private Delegate Sub DelegatedAddLine(ByRef inText As String, ByVal textColour As System.Drawing.Color)
-    Private Delegate Sub DelgatedStoreContent(ByVal filePath As String, ByVal fileName As String)
+    Private Delegate Sub DelegatedStoreContent(ByVal filePath As String, ByVal fileName As String)
     Private Delegate Sub DelegatedGetContent(ByRef outContent As String)
 
     Public Sub StoreContentToFile(ByVal filePath As String, ByVal fileName As String)
         If outputTextBox.InvokeRequired Then
-            Dim storeContentDelegate As New DelgatedStoreContent(AddressOf StoreContent)
+            Dim storeContentDelegate As New DelegatedStoreContent(AddressOf StoreContent)
             outputTextBox.Invoke(storeContentDelegate, New Object() {filePath, fileName})
 
         Else
@@ -203,8 +203,7 @@ Public Class COutputTextBox
 
     Public Sub AddErrorMessage(ByRef errorMessageText As String)
         AddLineToOutputTextBox(errorMessageText, Color.Red)
-        ' Only error messages are recorded in lastTextAdded.
-        lastTextAdded = errorMessageText
+        lastErrorMessage = errorMessageText
     End Sub
 
     Public Sub AddPassMessage(ByRef passMessageText As String)

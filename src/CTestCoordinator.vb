@@ -603,7 +603,7 @@ Public Class CTestCoordinator
                                     ByRef outputControlArray As COutputControlArray) As Boolean
         ' Every failing in-use client is logged before the result is returned, not just the first
         ' one. Clients that are not in use are ignored.
-        Dim errorOccured As Boolean = False
+        Dim errorOccurred As Boolean = False
         Dim clientControllerId As Integer
 
         For clientControllerId = 0 To 1
@@ -615,11 +615,11 @@ Public Class CTestCoordinator
                                           CType(clientControllerId, TClientControllerId), _
                                           outputControlArray, _
                                           errorText(clientControllerId))
-                    errorOccured = True
+                    errorOccurred = True
                 End If
             End If
         Next clientControllerId
-        CheckForErrors = errorOccured
+        CheckForErrors = errorOccurred
     End Function
 
     Private Sub OutputTestErrorResult(ByRef inputCSVFileHeaderLine As CInputCSVFileHeaderLine, _

@@ -180,7 +180,7 @@ Public Class CTestCoordinatorMessageBuffer
     ''' </summary>
     Public Function TestMessageBuffer() As Integer
 
-        Dim success As Integer = 0
+        Dim failedCheckNumber As Integer = 0
         Dim startIndex As Integer = bufferIndex
 
         Add8BitToMessageBuffer(CByte(25))
@@ -194,40 +194,40 @@ Public Class CTestCoordinatorMessageBuffer
         AddDoubleToMessageBuffer(CDbl(6789.7412))
         AddDoubleToMessageBuffer(CDbl(9182.942))
         bufferIndex = startIndex
-        If (success = 0) Then
-            If (Get8BitFromMessageBuffer() <> &H19) Then success = 1
+        If (failedCheckNumber = 0) Then
+            If (Get8BitFromMessageBuffer() <> &H19) Then failedCheckNumber = 1
         End If
-        If (success = 0) Then
-            If (Get8BitFromMessageBuffer() <> &H43) Then success = 2
+        If (failedCheckNumber = 0) Then
+            If (Get8BitFromMessageBuffer() <> &H43) Then failedCheckNumber = 2
         End If
-        If (success = 0) Then
-            If (Get16BitFromMessageBuffer() <> &H100) Then success = 3
+        If (failedCheckNumber = 0) Then
+            If (Get16BitFromMessageBuffer() <> &H100) Then failedCheckNumber = 3
         End If
-        If (success = 0) Then
-            If (Get16BitFromMessageBuffer() <> &H1) Then success = 4
+        If (failedCheckNumber = 0) Then
+            If (Get16BitFromMessageBuffer() <> &H1) Then failedCheckNumber = 4
         End If
 
-        If (success = 0) Then
-            If (Get32BitFromMessageBuffer() <> &HFFFF0000UI) Then success = 5
+        If (failedCheckNumber = 0) Then
+            If (Get32BitFromMessageBuffer() <> &HFFFF0000UI) Then failedCheckNumber = 5
         End If
-        If (success = 0) Then
-            If (Get32BitFromMessageBuffer() <> &HFFFF03FCUI) Then success = 6
+        If (failedCheckNumber = 0) Then
+            If (Get32BitFromMessageBuffer() <> &HFFFF03FCUI) Then failedCheckNumber = 6
         End If
-        If (success = 0) Then
-            If (GetSingleFromMessageBuffer() <> 75.5) Then success = 7
+        If (failedCheckNumber = 0) Then
+            If (GetSingleFromMessageBuffer() <> 75.5) Then failedCheckNumber = 7
         End If
-        If (success = 0) Then
-            If (GetSingleFromMessageBuffer() <> CSng(6789.741)) Then success = 8
+        If (failedCheckNumber = 0) Then
+            If (GetSingleFromMessageBuffer() <> CSng(6789.741)) Then failedCheckNumber = 8
         End If
-        If (success = 0) Then
-            If (GetDoubleFromMessageBuffer() <> 6789.7412) Then success = 9
+        If (failedCheckNumber = 0) Then
+            If (GetDoubleFromMessageBuffer() <> 6789.7412) Then failedCheckNumber = 9
         End If
-        If (success = 0) Then
-            If (GetDoubleFromMessageBuffer() <> 9182.942) Then success = 10
+        If (failedCheckNumber = 0) Then
+            If (GetDoubleFromMessageBuffer() <> 9182.942) Then failedCheckNumber = 10
         End If
         bufferIndex = startIndex
 
-        TestMessageBuffer = success
+        TestMessageBuffer = failedCheckNumber
     End Function
 
 End Class

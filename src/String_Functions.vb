@@ -51,8 +51,8 @@ Module String_Functions
     ''' </summary>
     Public Function String_Functions_Convert_Text_To_Data(ByRef sourceText As String, dataDescriptorDataType As TDataDescriptorDataType) As TStringFunctionsResult
         Dim returnValue As TStringFunctionsResult
-        Dim averageDouble As Double
-        Dim averageSingle As Single
+        Dim convertedDouble As Double
+        Dim convertedSingle As Single
 
         returnValue = TStringFunctionsResult.STRING_FUNCTIONS_RESULT_INVALID_DATA
 
@@ -64,7 +64,7 @@ Module String_Functions
                     ' range, such as "403.40282347e+7890", also throws, so it is INVALID_DATA
                     ' rather than OUT_OF_RANGE. CDbl reads the text using the current culture's
                     ' number format.
-                    averageDouble = CDbl(sourceText)
+                    convertedDouble = CDbl(sourceText)
                     returnValue = TStringFunctionsResult.STRING_FUNCTIONS_RESULT_OK
                 Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_STRING
                     ' Exactly one character is OK, while "" and "1.79" give INVALID_DATA. Null
@@ -83,42 +83,42 @@ Module String_Functions
                 ' integer types.
                 Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TUSIGN8
                     '-128 to 255
-                    If (averageDouble > 255) Or (averageDouble < -128) Then
+                    If (convertedDouble > 255) Or (convertedDouble < -128) Then
                         returnValue = TStringFunctionsResult.STRING_FUNCTIONS_RESULT_OUT_OF_RANGE
                     End If
                 Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_COIL
                     ' "1.0" also passes, since only the numeric value is compared.
-                    If (averageDouble <> 1) And (averageDouble <> 0) Then
+                    If (convertedDouble <> 1) And (convertedDouble <> 0) Then
                         returnValue = TStringFunctionsResult.STRING_FUNCTIONS_RESULT_OUT_OF_RANGE
                     End If
                 Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TUSIGN16
                     '-32768 to 65535
-                    If (averageDouble > 65535) Or (averageDouble < -32768) Then
+                    If (convertedDouble > 65535) Or (convertedDouble < -32768) Then
                         returnValue = TStringFunctionsResult.STRING_FUNCTIONS_RESULT_OUT_OF_RANGE
                     End If
                 Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TUSIGN32
                     '-2147483648 to 4294967295
-                    If (averageDouble > &HFFFFFFFFUI) Or (averageDouble < &H80000000I) Then
+                    If (convertedDouble > &HFFFFFFFFUI) Or (convertedDouble < &H80000000I) Then
                         returnValue = TStringFunctionsResult.STRING_FUNCTIONS_RESULT_OUT_OF_RANGE
                     End If
                 Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TFLOAT
                     ' A Double above the Single range converts to infinity rather than throwing,
                     ' so "403.40282347e+78" is caught here as OUT_OF_RANGE.
-                    averageSingle = CSng(averageDouble)
-                    If Single.IsNaN(averageSingle) Or Single.IsNegativeInfinity(averageSingle) Or Single.IsPositiveInfinity(averageSingle) Then
+                    convertedSingle = CSng(convertedDouble)
+                    If Single.IsNaN(convertedSingle) Or Single.IsNegativeInfinity(convertedSingle) Or Single.IsPositiveInfinity(convertedSingle) Then
                         returnValue = TStringFunctionsResult.STRING_FUNCTIONS_RESULT_OUT_OF_RANGE
                     End If
                     ' CDbl gives 0 for text below the Double range, and CSng gives 0 below the
                     ' Single range. A zero result from any text other than "0" or "0.0" is
                     ' therefore out of range, and that includes "0.00" and "-0".
-                    If (sourceText <> "0") And (sourceText <> "0.0") And (averageSingle = 0) Then
+                    If (sourceText <> "0") And (sourceText <> "0.0") And (convertedSingle = 0) Then
                         returnValue = TStringFunctionsResult.STRING_FUNCTIONS_RESULT_OUT_OF_RANGE
                     End If
                 Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TDOUBLE
-                    If Double.IsNaN(averageDouble) Or Double.IsInfinity(averageDouble) Or Double.IsNegativeInfinity(averageDouble) Or Double.IsPositiveInfinity(averageDouble) Then
+                    If Double.IsNaN(convertedDouble) Or Double.IsInfinity(convertedDouble) Or Double.IsNegativeInfinity(convertedDouble) Or Double.IsPositiveInfinity(convertedDouble) Then
                         returnValue = TStringFunctionsResult.STRING_FUNCTIONS_RESULT_OUT_OF_RANGE
                     End If
-                    If (sourceText <> "0") And (sourceText <> "0.0") And (averageDouble = 0) Then
+                    If (sourceText <> "0") And (sourceText <> "0.0") And (convertedDouble = 0) Then
                         returnValue = TStringFunctionsResult.STRING_FUNCTIONS_RESULT_OUT_OF_RANGE
                     End If
             End Select
