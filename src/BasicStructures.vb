@@ -443,7 +443,7 @@ Public Class CDataField
             ' "B". An empty quoted column yields no field. Trim also strips any quote characters
             ' at either end of the text itself.
             If dataFieldLineColumns(dataFieldColumnPosition).StartsWith(Chr(34)) Then
-                dataFieldLineColumns(dataFieldColumnPosition) = dataFieldLineColumns(dataFieldColumnPosition).Trim(CType(Chr(34), Char))
+                dataFieldLineColumns(dataFieldColumnPosition) = dataFieldLineColumns(dataFieldColumnPosition).Trim(Chr(34))
                 For dataFieldEntryEditPosition = 0 To (dataFieldLineColumns(dataFieldColumnPosition).Length - 1)
                     AddDataFieldEntry(dataFieldLineColumns(dataFieldColumnPosition).Chars(dataFieldEntryEditPosition))
                 Next

@@ -164,9 +164,6 @@ Public Class CClientControllerHART
     End Function
 
     Public Function SendHARTCommand(ByVal commandNumber As Short) As TTestStepResult
-        Dim processTestStepResult As TTestStepResult
-
-        processTestStepResult = TTestStepResult.TEST_STEP_RESULT_INVALID_COMMAND_NUMBER
         ' Assigning cDoCommand starts the command. The conversion from the CSV text to Short
         ' throws if the text is not a number in Short range.
         hartActiveX.cDoCommand = commandNumber
@@ -176,7 +173,7 @@ Public Class CClientControllerHART
             Call Application.DoEvents()
         Loop
 
-        SendHARTCommand = processTestStepResult
+        SendHARTCommand = TTestStepResult.TEST_STEP_RESULT_INVALID_COMMAND_NUMBER
     End Function
 
     Public Function ProcessWriteCommand(ByRef hartInputCSVFileLine As CInputCSVFileUniqueProtocolData, ByRef dataDescriptor As CDataDescriptor, ByRef dataField As CDataField, ByRef messageBuffer As CTestCoordinatorMessageBuffer, ByVal useNewBuffer As Boolean) As Integer

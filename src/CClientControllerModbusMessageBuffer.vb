@@ -220,8 +220,7 @@ Public Class CClientControllerModbusMessageBuffer
         ' Reads only the first byte of the two-byte slot that Add8Bit writes and skips the
         ' padding. Word order does not apply.
         value = bufferModbusActiveX.MessageBuffer(bufferIndex)
-        bufferIndex = bufferIndex + 1
-        bufferIndex = bufferIndex + 1
+        bufferIndex = bufferIndex + 2
         Return value
     End Function
     Public Function Get16Bit(modbusWordOrderSettings As TClientControllerModbusWordOrderSettings) As UShort

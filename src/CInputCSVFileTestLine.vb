@@ -301,7 +301,6 @@ Public Class CInputCSVFileTestLine
         ' This test returns and false when the error is the missing or incorrect Descripotr/Field and will generate the error
         ' messages but true when the error is something else and the they will be generated with a later test
 
-        Const NUMBER_OF_DATA_REQUIREMENTS As Integer = 2
         Dim clientIndex As Integer
         ' Both protocols' results are kept in arrays so the all-empty test after the loop can see
         ' both at once.
@@ -376,7 +375,6 @@ Public Class CInputCSVFileTestLine
         ' This test returns and false when the error is the missing or incorrect Descripotr/Field and will generate the error
         ' messages but true when the error is something else and the they will be generated with a later test
 
-        Const NUMBER_OF_DATA_REQUIREMENTS As Integer = 2
         Dim clientIndex As Integer
         Dim dataDescriptorPresent As Boolean
         Dim dataFieldPresent As Boolean
@@ -428,7 +426,6 @@ Public Class CInputCSVFileTestLine
         ' This test returns and false when the error is the missing or incorrect Descripotr/Field and will generate the error
         ' messages but true when the error is something else and the they will be generated with a later test
 
-        Const NUMBER_OF_DATA_REQUIREMENTS As Integer = 2
         Dim clientIndex As Integer
         ' Kept per protocol so the descriptor test after the loop can see both protocols together.
         Dim dataDescriptorPresent(1) As Boolean
@@ -730,15 +727,12 @@ Public Class CInputCSVFileTestLine
         '       CheckDescriptorsForAtLeastOneProtocol
         Dim functionResult As Integer
         Dim inputCSVFileHeaderLine As New CInputCSVFileHeaderLine
-        Dim inputCSVFileLine As CInputCSVFileLine
         Dim inputCSVFileTestLineTestBatch As CTestInputCSVFileTestLineTestBatch
         Dim outputControlArray As COutputControlArray
         Dim outputTextBox As COutputTextBox
         ' This control is not added to any form here. Messages from steps that are expected to
         ' fail collect in it and nowhere else.
         Dim outputRichTextBox As New RichTextBox
-        inputCSVFileLine = New CInputCSVFileLine
-        Const DEBUG_LEVEL As Integer = 0
         ' Passed by reference to every batch run, so it counts steps across all batches in this
         ' function.
         Dim debugCount As Integer = 0
@@ -1146,13 +1140,10 @@ Public Class CInputCSVFileTestLine
         '   CheckDataFieldsAgainstDataDescriptors
         Dim functionResult As Integer
         Dim inputCSVFileHeaderLine As New CInputCSVFileHeaderLine
-        Dim inputCSVFileLine As CInputCSVFileLine
         Dim inputCSVFileTestLineTestBatch As CTestInputCSVFileTestLineTestBatch
         Dim outputControlArray As COutputControlArray
         Dim outputTextBox As COutputTextBox
         Dim outputRichTextBox As New RichTextBox
-        inputCSVFileLine = New CInputCSVFileLine
-        Const DEBUG_LEVEL As Integer = 0
         Dim debugCount As Integer = 0
         functionResult = 0
         inputCSVFileTestLineTestBatch = Nothing
@@ -1289,13 +1280,10 @@ Public Class CInputCSVFileTestLine
         '   CheckDataFieldsAndDataDescriptorsCrossCompatibility
         Dim functionResult As Integer
         Dim inputCSVFileHeaderLine As New CInputCSVFileHeaderLine
-        Dim inputCSVFileLine As CInputCSVFileLine
         Dim inputCSVFileTestLineTestBatch As CTestInputCSVFileTestLineTestBatch
         Dim outputControlArray As COutputControlArray
         Dim outputTextBox As COutputTextBox
         Dim outputRichTextBox As New RichTextBox
-        inputCSVFileLine = New CInputCSVFileLine
-        Const DEBUG_LEVEL As Integer = 0
         Dim debugCount As Integer = 0
         functionResult = 0
         inputCSVFileTestLineTestBatch = Nothing

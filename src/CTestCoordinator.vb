@@ -58,9 +58,7 @@ Public Class CTestCoordinator
         Dim configDetailsArray() As String = Nothing
 
         Dim i As Integer
-        Dim stopTestRequested As Boolean
         Dim inUse As Boolean
-        Dim errorText As String = Nothing
 
         ' Add header text to output 
         testCoordinatorOutputControlArray.outputTextBox.AddHeaderLine(testCoordinatorProjectData)
@@ -83,7 +81,6 @@ Public Class CTestCoordinator
                 testCoordinatorOutputControlArray.outputTextBox.AddSeparatorLine()
 
                 ' Execute test steps
-                stopTestRequested = False
                 ' Set only after both lookup and session start succeeded. On any failure the loop
                 ' is skipped, and the flag is cleared at the end either way.
                 testCoordinatorProjectData.testRunning = True
@@ -91,7 +88,6 @@ Public Class CTestCoordinator
                 ' comment and test indexes advance only for their own line type. For example, line
                 ' types comment, test, test use comment entry 0, then test entries 0 and 1.
                 Do While (inputCSVFileLineIndex < testCoordinatorInputCSVFile.inputCSVFileLineCount) And _
-                          stopTestRequested = False And _
                           testStopRequested = False
                     ' Allow interupt
                     Application.DoEvents()
@@ -180,20 +176,17 @@ Public Class CTestCoordinator
                 ' Buffers exist only for in-use clients. Any later buffer access for a slot that
                 ' is not in use finds Nothing.
                 clientControllerMessageBuffers(clientControllerId) = New CTestCoordinatorMessageBuffer
-                inUse = inputCSVFileHeaderLine.clientInUse(clientControllerId)
-                If inUse = True Then
-                    ' A client with neither descriptors nor data field entries is not contacted.
-                    ' Its result slot keeps the array default and its error text stays Nothing.
-                    If clientControllerDataDescriptors(clientControllerId).dataDescriptorCount > 0 Or _
-                       clientControllerDataFields(clientControllerId).dataFieldEntryCount > 0 Then
-                        Application.DoEvents()
-                        clientControllerTestStepResults(clientControllerId) = _
-                            clientControllers(clientControllerId).ProcessTestStep(inputCSVFileTestLine, _
-                            clientControllerDataDescriptors(clientControllerId), _
-                            clientControllerDataFields(clientControllerId), _
-                            clientControllerMessageBuffers(clientControllerId), outputControlArray, _
-                            errorText(clientControllerId))
-                    End If
+                ' A client with neither descriptors nor data field entries is not contacted.
+                ' Its result slot keeps the array default and its error text stays Nothing.
+                If clientControllerDataDescriptors(clientControllerId).dataDescriptorCount > 0 Or _
+                   clientControllerDataFields(clientControllerId).dataFieldEntryCount > 0 Then
+                    Application.DoEvents()
+                    clientControllerTestStepResults(clientControllerId) = _
+                        clientControllers(clientControllerId).ProcessTestStep(inputCSVFileTestLine, _
+                        clientControllerDataDescriptors(clientControllerId), _
+                        clientControllerDataFields(clientControllerId), _
+                        clientControllerMessageBuffers(clientControllerId), outputControlArray, _
+                        errorText(clientControllerId))
                 End If
             End If
         Next clientControllerId
@@ -335,8 +328,6 @@ Public Class CTestCoordinator
                                             ByRef errorText() As String, _
                                             ByRef clientControllerTestStepResults() As TTestStepResult) As Object
         Dim clientControllerId As Integer
-        Dim result As Object
-        result = 0
         ' Set all message buffers to be empty
         For clientControllerId = 0 To 1
             If inputCSVFileHeaderLine.clientInUse(clientControllerId) = True Then
@@ -371,7 +362,7 @@ Public Class CTestCoordinator
                                 clientControllerMessageBuffer, clientControllerDataDescriptor, _
                                 outputControlArray, errorText, clientControllerTestStepResults)
         End Select
-        ProcessTestStepResults = result
+        ProcessTestStepResults = 0
     End Function
 
     ''' <summary>
@@ -813,10 +804,8 @@ Public Class CTestCoordinator
                                                       ByRef errorText() As String, _
                                                       ByRef clientControllerTestStepResults() As TTestStepResult)
 
-        Dim compareResult As Boolean
         Dim dataDescriptorIndex As Integer
         Dim dataFieldEntryIndex As Integer
-        Dim counter(1) As Integer
         Dim clientSkip(1) As Boolean
         Dim clientControllerId As Integer
         Dim testCoordinatorResultSet As New CTestCoordinatorResultSet
@@ -826,7 +815,6 @@ Public Class CTestCoordinator
 
             ' Process results
             For clientControllerId = 0 To 1
-                counter(clientControllerId) = 0
                 clientSkip(clientControllerId) = False
             Next clientControllerId
 

@@ -16,7 +16,7 @@ Public Class CTestCoordinatorMessageBuffer
     ''' </summary>
     Public Function Get8BitFromMessageBuffer() As Byte
         Dim value As Byte = 0
-        If ((bufferIndex < TEST_COORDINATOR_MESSAGE_BUFFER_SIZE)) Then
+        If (bufferIndex < TEST_COORDINATOR_MESSAGE_BUFFER_SIZE) Then
             value = messageData(bufferIndex)
             bufferIndex += 1
         End If
@@ -26,10 +26,10 @@ Public Class CTestCoordinatorMessageBuffer
     Public Function Get16BitFromMessageBuffer() As UShort
         Dim value As UShort = 0
         ' The value needs two bytes, so 2046 is the last start index that fits.
-        If ((bufferIndex <= TEST_COORDINATOR_MESSAGE_BUFFER_SIZE - 2)) Then
+        If (bufferIndex <= TEST_COORDINATOR_MESSAGE_BUFFER_SIZE - 2) Then
             ' BitConverter uses the machine byte order, which is little-endian on Windows. The
             ' bytes 00 01 give 0x0100.
-            value = CType(ToUInt16(messageData, bufferIndex), UShort)
+            value = ToUInt16(messageData, bufferIndex)
             bufferIndex += 2
         End If
         Get16BitFromMessageBuffer = value
@@ -37,8 +37,8 @@ Public Class CTestCoordinatorMessageBuffer
 
     Public Function Get32BitFromMessageBuffer() As UInteger
         Dim value As UInteger = 0
-        If ((bufferIndex <= TEST_COORDINATOR_MESSAGE_BUFFER_SIZE - 4)) Then
-            value = CType(ToUInt32(messageData, bufferIndex), UInteger)
+        If (bufferIndex <= TEST_COORDINATOR_MESSAGE_BUFFER_SIZE - 4) Then
+            value = ToUInt32(messageData, bufferIndex)
             bufferIndex += 4
         End If
         Get32BitFromMessageBuffer = value
@@ -46,8 +46,8 @@ Public Class CTestCoordinatorMessageBuffer
 
     Public Function GetSingleFromMessageBuffer() As Single
         Dim value As Single = 0
-        If ((bufferIndex <= TEST_COORDINATOR_MESSAGE_BUFFER_SIZE - 4)) Then
-            value = CType(ToSingle(messageData, bufferIndex), Single)
+        If (bufferIndex <= TEST_COORDINATOR_MESSAGE_BUFFER_SIZE - 4) Then
+            value = ToSingle(messageData, bufferIndex)
             bufferIndex += 4
         End If
         GetSingleFromMessageBuffer = value
@@ -55,7 +55,7 @@ Public Class CTestCoordinatorMessageBuffer
 
     Public Function GetDoubleFromMessageBuffer() As Double
         Dim value As Double = 0
-        If ((bufferIndex <= TEST_COORDINATOR_MESSAGE_BUFFER_SIZE - 8)) Then
+        If (bufferIndex <= TEST_COORDINATOR_MESSAGE_BUFFER_SIZE - 8) Then
             value = ToDouble(messageData, bufferIndex)
             bufferIndex += 8
         End If
@@ -83,15 +83,14 @@ Public Class CTestCoordinatorMessageBuffer
     End Sub
 
     Public Sub Add16BitToMessageBuffer(ByRef value As UShort)
-        Dim data() As Byte = New Byte(0) {}
+        Dim data() As Byte
         Dim i As Integer
 
         If (bufferIndex <= (TEST_COORDINATOR_MESSAGE_BUFFER_SIZE - 2)) Then
             ' GetBytes returns the machine byte order, the same order the Get functions expect
             ' when reading back.
             data = GetBytes(value)
-            If (data Is Nothing) Then
-            Else
+            If data IsNot Nothing Then
                 For i = 0 To 1
                     messageData(bufferIndex + i) = data(i)
                 Next
@@ -100,13 +99,12 @@ Public Class CTestCoordinatorMessageBuffer
         End If
     End Sub
     Public Sub Add32BitToMessageBuffer(ByRef value As UInteger)
-        Dim data() As Byte = New Byte(0) {}
+        Dim data() As Byte
         Dim i As Integer
 
         If (bufferIndex <= (TEST_COORDINATOR_MESSAGE_BUFFER_SIZE - 4)) Then
             data = GetBytes(value)
-            If (data Is Nothing) Then
-            Else
+            If data IsNot Nothing Then
                 For i = 0 To 3
                     messageData(bufferIndex + i) = data(i)
                 Next
@@ -116,13 +114,12 @@ Public Class CTestCoordinatorMessageBuffer
     End Sub
 
     Public Sub AddSingleToMessageBuffer(ByRef value As Single)
-        Dim data() As Byte = New Byte(0) {}
+        Dim data() As Byte
         Dim i As Integer
 
         If (bufferIndex <= (TEST_COORDINATOR_MESSAGE_BUFFER_SIZE - 4)) Then
             data = GetBytes(value)
-            If (data Is Nothing) Then
-            Else
+            If data IsNot Nothing Then
                 For i = 0 To 3
                     messageData(bufferIndex + i) = data(i)
                 Next
@@ -132,13 +129,12 @@ Public Class CTestCoordinatorMessageBuffer
     End Sub
 
     Public Sub AddDoubleToMessageBuffer(ByRef value As Double)
-        Dim data() As Byte = New Byte(0) {}
+        Dim data() As Byte
         Dim i As Integer
 
         If (bufferIndex <= (TEST_COORDINATOR_MESSAGE_BUFFER_SIZE - 8)) Then
             data = GetBytes(value)
-            If (data Is Nothing) Then
-            Else
+            If data IsNot Nothing Then
                 For i = 0 To 7
                     messageData(bufferIndex + i) = data(i)
                 Next
@@ -191,8 +187,8 @@ Public Class CTestCoordinatorMessageBuffer
         Add32BitToMessageBuffer(&HFFFF03FCUI)
         AddSingleToMessageBuffer(CSng(75.5))
         AddSingleToMessageBuffer(CSng(6789.741))
-        AddDoubleToMessageBuffer(CDbl(6789.7412))
-        AddDoubleToMessageBuffer(CDbl(9182.942))
+        AddDoubleToMessageBuffer(6789.7412)
+        AddDoubleToMessageBuffer(9182.942)
         bufferIndex = startIndex
         If (failedCheckNumber = 0) Then
             If (Get8BitFromMessageBuffer() <> &H19) Then failedCheckNumber = 1

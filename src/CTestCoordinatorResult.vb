@@ -1,6 +1,5 @@
 Option Strict On
 Option Explicit On
-Imports System.Math
 
 ''' <summary>
 ''' Holds one test step's result. Only the field that matches dataType is meaningful. Storing a new
@@ -71,7 +70,7 @@ Public Class CTestCoordinatorResult
                     dataTDOUBLE = CDbl(value)
                     dataType = TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TDOUBLE
                 Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_STRING
-                    dataSTRING = CStr(value)
+                    dataSTRING = value
                     dataType = TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_STRING
             End Select
         Catch

@@ -181,8 +181,6 @@ Public Class HvPvM
     'Menu initialise function
     Private Sub InitialiseConfigMenu()
 
-        Dim clientList(0) As String
-
         If inputCSVFile.inputCSVFileHeaderLine.clientCount > 0 Then
 
             ' Index 1 is the Configure menu, from the File, Configure, Font order in the designer.

@@ -1,6 +1,5 @@
 Option Strict On
 Option Explicit On
-Imports VB = Microsoft.VisualBasic
 Public Enum TTestStepResult
     TEST_STEP_RESULT_OK
     TEST_STEP_RESULT_NO_RESPONSE

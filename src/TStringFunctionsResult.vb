@@ -1,6 +1,5 @@
 Option Strict On
 Option Explicit On
-Imports VB = Microsoft.VisualBasic
 Public Enum TStringFunctionsResult
     ''' <summary>
     ''' OK is 0, so an unassigned result reads as OK.
