@@ -24,11 +24,11 @@ Public Class CDataDescriptor
         AddDescriptorLine = True
 
         ' Split the line into the column entries
-        descriptorLineColumnCount = CSV_Functions_GetColumnCount(descriptorLine, ",")
+        descriptorLineColumnCount = CSV_Functions_GetColumnCount(descriptorLine, STRING_CONSTANTS_ITEM_SEPARATOR_CHARACTER)
         ' Entries are type/count pairs, type first, so the column count must be even. For example,
         ' "TUSIGN16,2,TFLOAT,1" has four columns and yields two entries.
         If descriptorLineColumnCount Mod 2 = 0 Then
-            CSV_Functions_SplitCSVColumns(descriptorLine, descriptorLineColumns, descriptorLineColumnCount, True, ",")
+            CSV_Functions_SplitCSVColumns(descriptorLine, descriptorLineColumns, descriptorLineColumnCount, True, STRING_CONSTANTS_ITEM_SEPARATOR_CHARACTER)
             Do While (descriptorLineColumnPosition < descriptorLineColumnCount)
                 quotedText = False
                 descriptorEntryLine(0) = descriptorLineColumns(descriptorLineColumnPosition + 0)
@@ -36,7 +36,7 @@ Public Class CDataDescriptor
                 ' A pair counts as quoted only when the first column opens with a double quote and
                 ' the second closes with one. Trim then removes every leading and trailing quote
                 ' from both. Quoted pairs are checked as string entries.
-                If (descriptorEntryLine(0).StartsWith(Chr(34))) And (descriptorEntryLine(1).EndsWith(Chr(34))) Then
+                If (descriptorEntryLine(0).StartsWith(STRING_CONSTANTS_STRING_INDICATOR)) And (descriptorEntryLine(1).EndsWith(STRING_CONSTANTS_STRING_INDICATOR)) Then
                     quotedText = True
                     descriptorEntryLine(0) = descriptorEntryLine(0).Trim(Chr(34))
                     descriptorEntryLine(1) = descriptorEntryLine(1).Trim(Chr(34))
@@ -215,7 +215,7 @@ Public Class CDataDescriptor
 
         ' A skip is written as "*,*" and carries no type. Its zero count keeps it out of every
         ' length and item total.
-        If dataDescriptorEntryLine(0) = "*" And dataDescriptorEntryLine(1) = "*" Then
+        If dataDescriptorEntryLine(0) = STRING_CONSTANTS_ITEM_IGNORE And dataDescriptorEntryLine(1) = STRING_CONSTANTS_ITEM_IGNORE Then
             dataDescriptorEntry.dataDescriptorDataType = TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_UNKNOWN
             dataDescriptorEntry.dataDescriptorDataTypeCount = 0
             dataDescriptorEntry.dataDescriptorOperation = TDataDescriptorOperation.DATA_DESCRIPTOR_OPERATION_SKIP
@@ -228,7 +228,7 @@ Public Class CDataDescriptor
         IsStartLeftTypeDataDescriptorEntry = TDataDescriptorEntryProcessResult.DATA_DESCRIPTOR_ENTRY_PROCESS_RESULT_WRONG_ENTRY_TYPE
         ' The '>' marker sits on the count column. It is stripped in place so the count converts
         ' as a plain integer, and the stripped text is written back into the caller's array.
-        If dataDescriptorEntryLine(1).StartsWith(">") Then
+        If dataDescriptorEntryLine(1).StartsWith(STRING_CONSTANTS_START_LEFT) Then
             IsStartLeftTypeDataDescriptorEntry = TDataDescriptorEntryProcessResult.DATA_DESCRIPTOR_ENTRY_PROCESS_RESULT_FAILED_PROCESSING
             dataDescriptorEntryLine(1) = dataDescriptorEntryLine(1).Substring(1)
             If GetCountInformationForDataDescriptorEntry(dataDescriptorEntryLine, outputControlArray, lineNumber, dataDescriptorEntry) = True Then
@@ -244,7 +244,7 @@ Public Class CDataDescriptor
         IsStartRightTypeDataDescriptorEntry = TDataDescriptorEntryProcessResult.DATA_DESCRIPTOR_ENTRY_PROCESS_RESULT_WRONG_ENTRY_TYPE
         ' Same handling as start left, with a '<' marker. The two kinds are told apart only by
         ' this first character.
-        If dataDescriptorEntryLine(1).StartsWith("<") Then
+        If dataDescriptorEntryLine(1).StartsWith(STRING_CONSTANTS_START_RIGHT) Then
             IsStartRightTypeDataDescriptorEntry = TDataDescriptorEntryProcessResult.DATA_DESCRIPTOR_ENTRY_PROCESS_RESULT_FAILED_PROCESSING
             dataDescriptorEntryLine(1) = dataDescriptorEntryLine(1).Substring(1)
             If GetCountInformationForDataDescriptorEntry(dataDescriptorEntryLine, outputControlArray, lineNumber, dataDescriptorEntry) = True Then
@@ -388,7 +388,7 @@ Public Class CDataDescriptorEntry
         ' The name table is indexed by enum value, and a match is cast back from the index. The
         ' seven named types must therefore have enum values 0 to 6 to be found. Matching is by
         ' exact text.
-        Do While (typeIndex < 7)
+        Do While (typeIndex < TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_UNKNOWN)
             If dataDescriptorEntryText = dataDescriptorStrings(typeIndex) Then
                 GetDataDescriptorEntryType = CType(typeIndex, TDataDescriptorDataType)
                 typeFound = True
@@ -437,12 +437,12 @@ Public Class CDataField
         Dim dataFieldColumnPosition As Integer
         Dim dataFieldEntryEditPosition As Integer
 
-        CSV_Functions_SplitCSVColumns(dataFieldLine, dataFieldLineColumns, dataFieldLineColumnCount, True, ",")
+        CSV_Functions_SplitCSVColumns(dataFieldLine, dataFieldLineColumns, dataFieldLineColumnCount, True, STRING_CONSTANTS_ITEM_SEPARATOR_CHARACTER)
         For dataFieldColumnPosition = 0 To (dataFieldLineColumnCount - 1)
             ' A quoted column becomes one field per character, so "AB" in quotes yields "A" and
             ' "B". An empty quoted column yields no field. Trim also strips any quote characters
             ' at either end of the text itself.
-            If dataFieldLineColumns(dataFieldColumnPosition).StartsWith(Chr(34)) Then
+            If dataFieldLineColumns(dataFieldColumnPosition).StartsWith(STRING_CONSTANTS_STRING_INDICATOR) Then
                 dataFieldLineColumns(dataFieldColumnPosition) = dataFieldLineColumns(dataFieldColumnPosition).Trim(Chr(34))
                 For dataFieldEntryEditPosition = 0 To (dataFieldLineColumns(dataFieldColumnPosition).Length - 1)
                     AddDataFieldEntry(dataFieldLineColumns(dataFieldColumnPosition).Chars(dataFieldEntryEditPosition))

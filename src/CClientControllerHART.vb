@@ -4,7 +4,6 @@
 ''' </summary>
 Public Class CClientControllerHART
     Implements CClientController
-    Private internalClientName As String
     Private internalClientControllerId As TClientControllerId
     Private clientControllerHARTData As CClientControllerHARTData
     Public hartActiveX As AxHARTXLib.AxHartX
@@ -184,9 +183,9 @@ Public Class CClientControllerHART
         ' The index is reset first so that the optional index byte lands at position 0, ahead of
         ' the data.
         hartActiveXMessageBuffer.bufferIndex = 0
-        If hartInputCSVFileLine.inputCSVFileUniqueProtocolData(1) <> "" Then
+        If hartInputCSVFileLine.inputCSVFileUniqueProtocolData(TClientControllerHARTInputCSVFileLineColumn.CLIENT_CONTROLLER_HART_INPUT_CSV_FILE_LINE_COLUMN_HART_INDEX) <> "" Then
             ' Converting the text to Byte throws for non-numeric text or values outside 0 to 255.
-            slotNumber = hartInputCSVFileLine.inputCSVFileUniqueProtocolData(1)
+            slotNumber = hartInputCSVFileLine.inputCSVFileUniqueProtocolData(TClientControllerHARTInputCSVFileLineColumn.CLIENT_CONTROLLER_HART_INPUT_CSV_FILE_LINE_COLUMN_HART_INDEX)
             Call hartActiveXMessageBuffer.Add8Bit(slotNumber)
             bufferLength = 1
             hartActiveXMessageBuffer.hasSlotNumber = True
@@ -203,7 +202,7 @@ Public Class CClientControllerHART
         bufferLength = bufferLength + dataDescriptor.GetDataDescriptionLength()
 
         hartActiveX.xReqLen = bufferLength
-        Call SendHARTCommand(hartInputCSVFileLine.inputCSVFileUniqueProtocolData(0))
+        Call SendHARTCommand(hartInputCSVFileLine.inputCSVFileUniqueProtocolData(TClientControllerHARTInputCSVFileLineColumn.CLIENT_CONTROLLER_HART_INPUT_CSV_FILE_LINE_COLUMN_HART_COMMAND))
 
         hartError = CheckErrorBytes()
         ' Response data is only copied out when no error was found, so messageBuffer keeps its old
@@ -222,8 +221,8 @@ Public Class CClientControllerHART
 
         bufferLength = 0
         hartActiveXMessageBuffer.bufferIndex = 0
-        If hartInputCSVFileLine.inputCSVFileUniqueProtocolData(1) <> "" Then
-            slotNumber = hartInputCSVFileLine.inputCSVFileUniqueProtocolData(1)
+        If hartInputCSVFileLine.inputCSVFileUniqueProtocolData(TClientControllerHARTInputCSVFileLineColumn.CLIENT_CONTROLLER_HART_INPUT_CSV_FILE_LINE_COLUMN_HART_INDEX) <> "" Then
+            slotNumber = hartInputCSVFileLine.inputCSVFileUniqueProtocolData(TClientControllerHARTInputCSVFileLineColumn.CLIENT_CONTROLLER_HART_INPUT_CSV_FILE_LINE_COLUMN_HART_INDEX)
             Call hartActiveXMessageBuffer.Add8Bit(slotNumber)
 
             ' A read carries at most the index byte as request data.
@@ -234,7 +233,7 @@ Public Class CClientControllerHART
             hartActiveXMessageBuffer.hasSlotNumber = False
         End If
 
-        Call SendHARTCommand(hartInputCSVFileLine.inputCSVFileUniqueProtocolData(0))
+        Call SendHARTCommand(hartInputCSVFileLine.inputCSVFileUniqueProtocolData(TClientControllerHARTInputCSVFileLineColumn.CLIENT_CONTROLLER_HART_INPUT_CSV_FILE_LINE_COLUMN_HART_COMMAND))
 
         hartError = CheckErrorBytes()
         If hartError = 0 Then
@@ -305,10 +304,10 @@ Public Class CClientControllerHART
         End Select
     End Sub
     Private Sub BuildActionString(ByRef inputCSVFileUniqueProtocolData As CInputCSVFileUniqueProtocolData, ByRef actionString As String)
-        If inputCSVFileUniqueProtocolData.inputCSVFileUniqueProtocolData(1) <> "" Then
-            actionString = "HART sending command " + inputCSVFileUniqueProtocolData.inputCSVFileUniqueProtocolData(0) + " and index " + inputCSVFileUniqueProtocolData.inputCSVFileUniqueProtocolData(1)
+        If inputCSVFileUniqueProtocolData.inputCSVFileUniqueProtocolData(TClientControllerHARTInputCSVFileLineColumn.CLIENT_CONTROLLER_HART_INPUT_CSV_FILE_LINE_COLUMN_HART_INDEX) <> "" Then
+            actionString = "HART sending command " + inputCSVFileUniqueProtocolData.inputCSVFileUniqueProtocolData(TClientControllerHARTInputCSVFileLineColumn.CLIENT_CONTROLLER_HART_INPUT_CSV_FILE_LINE_COLUMN_HART_COMMAND) + " and index " + inputCSVFileUniqueProtocolData.inputCSVFileUniqueProtocolData(TClientControllerHARTInputCSVFileLineColumn.CLIENT_CONTROLLER_HART_INPUT_CSV_FILE_LINE_COLUMN_HART_INDEX)
         Else
-            actionString = "HART sending command " + inputCSVFileUniqueProtocolData.inputCSVFileUniqueProtocolData(0)
+            actionString = "HART sending command " + inputCSVFileUniqueProtocolData.inputCSVFileUniqueProtocolData(TClientControllerHARTInputCSVFileLineColumn.CLIENT_CONTROLLER_HART_INPUT_CSV_FILE_LINE_COLUMN_HART_COMMAND)
         End If
 
     End Sub

@@ -115,7 +115,7 @@ Public Class CClientControllerModbus
         IsOwnedTestType = False
         ' Owned only when there are exactly these four column headers, in this order.
         If testDetails.Length = 4 Then
-            If testDetails(0) = "Modbus Command" And testDetails(1) = "Modbus Register" And testDetails(2) = "Modbus Data" And testDetails(3) = "Modbus Data Descriptor" Then IsOwnedTestType = True
+            If testDetails(0) = CLIENT_CONTROLLER_MODBUS_COLUMN_0 And testDetails(1) = CLIENT_CONTROLLER_MODBUS_COLUMN_1 And testDetails(2) = CLIENT_CONTROLLER_MODBUS_COLUMN_2 And testDetails(3) = CLIENT_CONTROLLER_MODBUS_COLUMN_3 Then IsOwnedTestType = True
         End If
 
     End Function
@@ -141,7 +141,7 @@ Public Class CClientControllerModbus
 
     Public Property clientName() As String Implements CClientController.clientName
         Get
-            Return "Modbus"
+            Return CLIENT_CONTROLLER_MODBUS_CLIENT_NAME
         End Get
         Set(ByVal Value As String)
 
@@ -227,7 +227,7 @@ Public Class CClientControllerModbus
         If commandParametersPresent Then
             ' The conversion to Short raises an overflow for a length above 32767.
             registerCount = CType(dataDescriptor.GetDataDescriptorRegisterLength, Short)
-            If modbusCommandNumber = 5 Or modbusCommandNumber = CLIENT_CONTROLLER_MODBUS_WRITE_MULTIPLE_COILS Then
+            If modbusCommandNumber = CLIENT_CONTROLLER_MODBUS_WRITE_SINGLE_COIL Or modbusCommandNumber = CLIENT_CONTROLLER_MODBUS_WRITE_MULTIPLE_COILS Then
                 isCoilCommand = True
             End If
             ' Coil writes need at least one descriptor item. When the data is not of coil type,
@@ -245,15 +245,15 @@ Public Class CClientControllerModbus
             End If
             Select Case modbusCommandNumber
 
-                Case 5
+                Case CLIENT_CONTROLLER_MODBUS_WRITE_SINGLE_COIL
                     ' The coil value is the first data field entry's text, which must convert to
                     ' an integer.
                     modbusResult = modbusActiveX.ForceSingleCoil(clientControllerModbusData.modbusDeviceAddress, CType(register, Integer), CType(dataField.dataFieldEntries(0).dataFieldEntryText, Integer))
-                Case 6
+                Case CLIENT_CONTROLLER_MODBUS_WRITE_SINGLE_REGISTER
                     modbusResult = modbusActiveX.PresetSingleRegister(clientControllerModbusData.modbusDeviceAddress, CType(register, Integer))
-                Case 15
+                Case CLIENT_CONTROLLER_MODBUS_WRITE_MULTIPLE_COILS
                     modbusResult = modbusActiveX.ForceMultipleCoils(clientControllerModbusData.modbusDeviceAddress, CType(register, Integer), registerCount)
-                Case 16
+                Case CLIENT_CONTROLLER_MODBUS_WRITE_MULTIPLE_REGISTERS
                     modbusResult = modbusActiveX.PresetMultipleRegisters(clientControllerModbusData.modbusDeviceAddress, CType(register, Integer), registerCount)
             End Select
         End If
@@ -285,7 +285,7 @@ Public Class CClientControllerModbus
         commandParametersPresent = GetMessageParameters(testStep, modbusCommandNumber, register)
         If commandParametersPresent Then
 
-            If modbusCommandNumber = 1 Or modbusCommandNumber = 2 Then isCoilCommand = True
+            If modbusCommandNumber = CLIENT_CONTROLLER_MODBUS_READ_COILS Or modbusCommandNumber = CLIENT_CONTROLLER_MODBUS_READ_DISCRETE_INPUTS Then isCoilCommand = True
             registerCount = CType(dataDescriptor.GetDataDescriptorRegisterLength(), Short)
             ' Same scaling as for writes: non-coil data read as coils counts 8 coils per unit.
             If isCoilCommand And dataDescriptor.dataDescriptorItems(0).dataDescriptorDataType <> TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_COIL Then
@@ -296,10 +296,10 @@ Public Class CClientControllerModbus
             outputControlArray.outputTextBox.AddMessage(actionString)
 
             Select Case modbusCommandNumber
-                Case 1 : modbusResult = modbusActiveX.ReadOutputStatus(clientControllerModbusData.modbusDeviceAddress, CType(register, Integer), registerCount)
-                Case 2 : modbusResult = modbusActiveX.ReadInputStatus(clientControllerModbusData.modbusDeviceAddress, CType(register, Integer), registerCount)
-                Case 3 : modbusResult = modbusActiveX.ReadOutputRegisters(clientControllerModbusData.modbusDeviceAddress, CType(register, Integer), registerCount)
-                Case 4 : modbusResult = modbusActiveX.ReadInputRegisters(clientControllerModbusData.modbusDeviceAddress, CType(register, Integer), registerCount)
+                Case CLIENT_CONTROLLER_MODBUS_READ_COILS : modbusResult = modbusActiveX.ReadOutputStatus(clientControllerModbusData.modbusDeviceAddress, CType(register, Integer), registerCount)
+                Case CLIENT_CONTROLLER_MODBUS_READ_DISCRETE_INPUTS : modbusResult = modbusActiveX.ReadInputStatus(clientControllerModbusData.modbusDeviceAddress, CType(register, Integer), registerCount)
+                Case CLIENT_CONTROLLER_MODBUS_READ_HOLDING_REGISTERS : modbusResult = modbusActiveX.ReadOutputRegisters(clientControllerModbusData.modbusDeviceAddress, CType(register, Integer), registerCount)
+                Case CLIENT_CONTROLLER_MODBUS_READ_INPUT_REGISTERS : modbusResult = modbusActiveX.ReadInputRegisters(clientControllerModbusData.modbusDeviceAddress, CType(register, Integer), registerCount)
             End Select
         End If
 
@@ -320,8 +320,8 @@ Public Class CClientControllerModbus
 
         GetMessageParameters = True
         Try
-            modbusCommandNumber = CType(testStep.inputCSVFileUniqueProtocolData(0), Short)
-            modbusRegisterNumber = CType(testStep.inputCSVFileUniqueProtocolData(1), Long)
+            modbusCommandNumber = CType(testStep.inputCSVFileUniqueProtocolData(TClientControllerModbusInputCSVFileLineColumn.CLIENT_CONTROLLER_MODBUS_INPUT_CSV_FILE_LINE_COLUMN_MODBUS_COMMAND), Short)
+            modbusRegisterNumber = CType(testStep.inputCSVFileUniqueProtocolData(TClientControllerModbusInputCSVFileLineColumn.CLIENT_CONTROLLER_MODBUS_INPUT_CSV_FILE_LINE_COLUMN_MODBUS_REGISTER), Long)
         Catch
             GetMessageParameters = False
         End Try
@@ -384,7 +384,6 @@ Public Class CClientControllerModbus
 
     End Sub
 
-    Private internalClientName As String
     Private internalClientControllerId As TClientControllerId
     Private clientControllerModbusData As New CClientControllerModbusData
     Public modbusActiveX As AxModbusActiveXLib.AxModbusActiveX

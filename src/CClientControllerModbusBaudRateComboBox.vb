@@ -28,7 +28,7 @@ Public Class CClientControllerModbusBaudRateComboBox
         Dim currentIndex As Integer = 0
         Dim found As Boolean = False
         ' A rate not in the table leaves the current selection unchanged.
-        While currentIndex < 9 And found = False
+        While currentIndex < TClientControllerModbusBaudRateSettings.MODBUS_BAUD_RATE_SETTINGS_COUNT And found = False
             If value = modbusBaudRateValues(currentIndex) Then
                 baudRateComboBox.SelectedIndex = currentIndex
                 found = True

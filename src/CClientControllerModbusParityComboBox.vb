@@ -21,7 +21,7 @@ Public Class CClientControllerModbusParityComboBox
 
         ' Compares the value with the index itself, which works only because modbusParityValues(i)
         ' equals i. A value outside 0 to 2 leaves the selection unchanged.
-        While index < 3 And Not found
+        While index < TClientControllerModbusParitySettings.MODBUS_PARITY_SETTINGS_COUNT And Not found
             If value = index Then
                 comboBox.SelectedIndex = index
                 found = True

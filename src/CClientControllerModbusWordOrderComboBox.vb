@@ -33,7 +33,7 @@ Public Class CClientControllerModbusWordOrderComboBox
 
         wordOrderValueItemIndex = 0
         entryFound = False
-        While wordOrderValueItemIndex < 2 And entryFound = False
+        While wordOrderValueItemIndex < TClientControllerModbusWordOrderSettings.MODBUS_WORD_ORDER_SETTINGS_IEEE_COUNT And entryFound = False
             ' The index is compared with the enum value itself, so this relies on each member's
             ' number equalling its array position. Any other value leaves the selection unchanged.
             If wordOrderValueItemIndex = value Then

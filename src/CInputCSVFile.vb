@@ -62,7 +62,7 @@ Public Class CInputCSVFile
                     faultText = ""
                     If columnText = "" Then
                         If Not canBeBlank Then faultText = " column contains no data."
-                    ElseIf columnText.Contains(".") Then
+                    ElseIf columnText.Contains(STRING_CONSTANTS_DECIMAL_POINT) Then
                         faultText = " column contains floating point data."
                     ElseIf Not Integer.TryParse(columnText, columnValue) Then
                         faultText = " column contains invalid data."

@@ -42,10 +42,10 @@ Public Class CInputCSVFileHeaderLine
         If clientCount = 0 Then
             outputString = "No valid test types found."
             outputControlArray.outputTextBox.AddErrorMessage(outputString)
-        ElseIf clientCount = 2 Then
+        ElseIf clientCount = TClientControllerId.CLIENT_CONTROLLER_ID_COUNT Then
             ' clientNames is indexed by ID. The same client matching both column blocks gives
             ' equal names here.
-            If clientNames(0) = clientNames(1) Then
+            If clientNames(TClientControllerId.CLIENT_CONTROLLER_ID_1) = clientNames(TClientControllerId.CLIENT_CONTROLLER_ID_2) Then
                 outputString = "Duplicate test types found, can't compare results from the same source."
                 outputControlArray.outputTextBox.AddErrorMessage(outputString)
             Else
@@ -88,14 +88,14 @@ Public Class CInputCSVFileHeaderLine
 
         ' Only the first two columns are checked here, by exact text. Protocol columns are checked
         ' by DetermineProjectTypeClients.
-        If inputCSVFileLine.inputCSVFileColumns(0) <> INPUT_CSV_FILE_HEADER_LINE_COLUMN_1 Or inputCSVFileLine.inputCSVFileColumns(1) <> INPUT_CSV_FILE_HEADER_LINE_COLUMN_2 Then
+        If inputCSVFileLine.inputCSVFileColumns(TInputCSVFileLineColumn.INPUT_CSV_FILE_LINE_COLUMN_PARAMETER_NAME) <> INPUT_CSV_FILE_HEADER_LINE_COLUMN_1 Or inputCSVFileLine.inputCSVFileColumns(TInputCSVFileLineColumn.INPUT_CSV_FILE_LINE_COLUMN_TEST_STEP_TYPE) <> INPUT_CSV_FILE_HEADER_LINE_COLUMN_2 Then
             outputControlArray.outputTextBox.AddErrorMessage("Invalid data found in header row. See user manual for correct format.")
             CheckTestHeaderRow = False
         End If
     End Function
     Private Sub AddClientDetails(ByRef clientName As String, ByVal clientId As TClientControllerId)
         'Set client name & Modbus & HART master in use
-        If clientId < 2 Then
+        If clientId < TClientControllerId.CLIENT_CONTROLLER_ID_COUNT Then
             clientInUse(clientId) = True
 
             ' clientInUse and clientNames are both indexed by ID. For example, if only ID_2 is

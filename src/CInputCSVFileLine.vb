@@ -99,7 +99,7 @@ Public Class CInputCSVFileLine
                 columnValue = CDbl(protocolDetails(clientControllerColumn))
 
                 ' Only a '.' counts as floating point data.
-                If protocolDetails(clientControllerColumn).Contains(".") Then
+                If protocolDetails(clientControllerColumn).Contains(STRING_CONSTANTS_DECIMAL_POINT) Then
                     outputControlArray.outputTextBox.AddErrorMessage(clientControllerName & " test line " & lineNumber.ToString & " " & clientControllerNameColumn & " column contains floating point data.")
                 Else
                     ' maxValue itself is accepted: with maxValue 255, "255" passes and "256"
@@ -125,7 +125,7 @@ Public Class CInputCSVFileLine
             ' column value must be 0 to 3 to stay in the block.
             columnIndex = INPUT_CSV_FILE_LINE_NON_PROTOCOL_SPECIFIC_COLUMN_COUNT + inputCSVFileLineProtocolColumn
         Else
-            columnIndex = INPUT_CSV_FILE_LINE_NON_PROTOCOL_SPECIFIC_COLUMN_COUNT + 4 + inputCSVFileLineProtocolColumn
+            columnIndex = INPUT_CSV_FILE_LINE_NON_PROTOCOL_SPECIFIC_COLUMN_COUNT + TInputCSVFileLineProtocolColumn.INPUT_CSV_FILE_LINE_PROTOCOL_COLUMN_COUNT + inputCSVFileLineProtocolColumn
         End If
 
         columnText = inputCSVFileColumns(columnIndex)
@@ -141,12 +141,12 @@ Public Class CInputCSVFileLine
     ''' </summary>
     Public Sub GetUniqueProtocolData(ByRef inputCSVFileUniqueProtocolData As CInputCSVFileUniqueProtocolData, ByVal clientControllerId As TClientControllerId)
         If clientControllerId = TClientControllerId.CLIENT_CONTROLLER_ID_1 Then
-            inputCSVFileUniqueProtocolData.inputCSVFileUniqueProtocolData(0) = inputCSVFileColumns(2)
-            inputCSVFileUniqueProtocolData.inputCSVFileUniqueProtocolData(1) = inputCSVFileColumns(3)
+            inputCSVFileUniqueProtocolData.inputCSVFileUniqueProtocolData(TInputCSVFileLineUniqueProtocolColumn.INPUT_CSV_FILE_LINE_UNIQUE_PROTOCOL_COLUMN_0) = inputCSVFileColumns(TInputCSVFileLineColumn.INPUT_CSV_FILE_LINE_COLUMN_PROTOCOL_1_PARAMETER_1)
+            inputCSVFileUniqueProtocolData.inputCSVFileUniqueProtocolData(TInputCSVFileLineUniqueProtocolColumn.INPUT_CSV_FILE_LINE_UNIQUE_PROTOCOL_COLUMN_1) = inputCSVFileColumns(TInputCSVFileLineColumn.INPUT_CSV_FILE_LINE_COLUMN_PROTOCOL_1_PARAMETER_2)
         Else
             'Second client type
-            inputCSVFileUniqueProtocolData.inputCSVFileUniqueProtocolData(0) = inputCSVFileColumns(6)
-            inputCSVFileUniqueProtocolData.inputCSVFileUniqueProtocolData(1) = inputCSVFileColumns(7)
+            inputCSVFileUniqueProtocolData.inputCSVFileUniqueProtocolData(TInputCSVFileLineUniqueProtocolColumn.INPUT_CSV_FILE_LINE_UNIQUE_PROTOCOL_COLUMN_0) = inputCSVFileColumns(TInputCSVFileLineColumn.INPUT_CSV_FILE_LINE_COLUMN_PROTOCOL_2_PARAMETER_1)
+            inputCSVFileUniqueProtocolData.inputCSVFileUniqueProtocolData(TInputCSVFileLineUniqueProtocolColumn.INPUT_CSV_FILE_LINE_UNIQUE_PROTOCOL_COLUMN_1) = inputCSVFileColumns(TInputCSVFileLineColumn.INPUT_CSV_FILE_LINE_COLUMN_PROTOCOL_2_PARAMETER_2)
         End If
     End Sub
 End Class

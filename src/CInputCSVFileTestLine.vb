@@ -42,8 +42,8 @@ Public Class CInputCSVFileTestLine
         inputCSVFileTestLineSourceLineNumber = inputCSVFileLineNumber
         ' Column 0 is the parameter name and column 1 the test type. The remaining columns are
         ' read per protocol by GetColumnForProtocol.
-        parameterNameString = inputCSVFileLine.inputCSVFileColumns(0)
-        testTypeString = inputCSVFileLine.inputCSVFileColumns(1)
+        parameterNameString = inputCSVFileLine.inputCSVFileColumns(TInputCSVFileLineColumn.INPUT_CSV_FILE_LINE_COLUMN_PARAMETER_NAME)
+        testTypeString = inputCSVFileLine.inputCSVFileColumns(TInputCSVFileLineColumn.INPUT_CSV_FILE_LINE_COLUMN_TEST_STEP_TYPE)
 
         ' Name the parameter test line
         If parameterNameString = "" Then
@@ -76,7 +76,7 @@ Public Class CInputCSVFileTestLine
             ' The loop stops at the first descriptor that fails, so the second protocol's
             ' descriptor is not parsed once the first fails. The data loop below is skipped in
             ' that case too.
-            Do While clientId < 2 And AddInputCSVFileTestLine
+            Do While clientId < TClientControllerId.CLIENT_CONTROLLER_ID_COUNT And AddInputCSVFileTestLine
                 inputCSVFileLine.GetColumnForProtocol(clientId, TInputCSVFileLineProtocolColumn.INPUT_CSV_FILE_LINE_PROTOCOL_COLUMN_DATA_DESCRIPTOR,
                                                       newDescriptorString)
                 AddInputCSVFileTestLine = inputCSVFileTestLineDataDescriptor(clientId).AddDescriptorLine(newDescriptorString, outputControlArray,
@@ -88,7 +88,7 @@ Public Class CInputCSVFileTestLine
             clientId = TClientControllerId.CLIENT_CONTROLLER_ID_1
             ' Data fields are only stored here. Whether they are present, match the descriptor
             ' count and convert to the descriptor's types is decided by the later checks.
-            Do While clientId < 2 And AddInputCSVFileTestLine
+            Do While clientId < TClientControllerId.CLIENT_CONTROLLER_ID_COUNT And AddInputCSVFileTestLine
                 inputCSVFileLine.GetColumnForProtocol(clientId, TInputCSVFileLineProtocolColumn.INPUT_CSV_FILE_LINE_PROTOCOL_COLUMN_DATA_FIELD,
                                                       newDataString)
                 inputCSVFileTestLineData(clientId).AddDataFieldLine(newDataString)
@@ -135,7 +135,7 @@ Public Class CInputCSVFileTestLine
     ''' </summary>
     Public Sub GetProtocolDataField(ByVal clientControllerId As TClientControllerId, ByRef dataField As CDataField)
         ' Return a reference to inputCSVFileTestLineData for a specified clientControllerId
-        If clientControllerId < 2 Then
+        If clientControllerId < TClientControllerId.CLIENT_CONTROLLER_ID_COUNT Then
             dataField = inputCSVFileTestLineData(clientControllerId)
         End If
     End Sub
@@ -145,7 +145,7 @@ Public Class CInputCSVFileTestLine
     ''' </summary>
     Public Sub GetProtocolDataDescriptor(ByVal clientControllerId As TClientControllerId, ByRef dataDescriptor As CDataDescriptor)
         ' Return a reference to inputCSVFileTestLineDataDescriptor for a specified clientControllerId
-        If clientControllerId < 2 Then
+        If clientControllerId < TClientControllerId.CLIENT_CONTROLLER_ID_COUNT Then
             dataDescriptor = inputCSVFileTestLineDataDescriptor(clientControllerId)
         End If
     End Sub
@@ -156,7 +156,7 @@ Public Class CInputCSVFileTestLine
     Public Sub GetUniqueProtocolData(ByVal clientControllerId As TClientControllerId,
                                      ByRef inputCSVFileUniqueProtocolData As CInputCSVFileUniqueProtocolData)
         ' Return a reference to inputCSVFileTestLineUniqueProtocolData for a specified clientControllerId
-        If clientControllerId < 2 Then
+        If clientControllerId < TClientControllerId.CLIENT_CONTROLLER_ID_COUNT Then
             inputCSVFileUniqueProtocolData = inputCSVFileTestLineUniqueProtocolData(clientControllerId)
         End If
     End Sub
@@ -466,7 +466,7 @@ Public Class CInputCSVFileTestLine
         ' therefore demands a descriptor on at least one protocol in use. With both in use, "Test
         ' 0;Read;;;;;;;;TUSIGN16,1" passes on protocol 2's descriptor alone.
         If CheckDescriptorsForAtLeastOneProtocol Then
-            If Not dataDescriptorPresent(0) And Not dataDescriptorPresent(1) Then
+            If Not dataDescriptorPresent(TClientControllerId.CLIENT_CONTROLLER_ID_1) And Not dataDescriptorPresent(TClientControllerId.CLIENT_CONTROLLER_ID_2) Then
                 ShowMessageForMissingAllProtocolDataDescriptor(outputControlArray)
                 CheckDescriptorsForAtLeastOneProtocol = False
             End If
@@ -588,7 +588,7 @@ Public Class CInputCSVFileTestLine
     Private Function DataDescriptorIsPresent(clientControllerId As TClientControllerId) As Boolean
         ' Test to see if a data descriptor exists
         DataDescriptorIsPresent = False
-        If clientControllerId < 2 Then
+        If clientControllerId < TClientControllerId.CLIENT_CONTROLLER_ID_COUNT Then
             If inputCSVFileTestLineDataDescriptor(clientControllerId).dataDescriptorCount > 0 Then
                 DataDescriptorIsPresent = True
             End If
@@ -601,7 +601,7 @@ Public Class CInputCSVFileTestLine
     Private Function DataFieldIsPresent(clientControllerId As TClientControllerId) As Boolean
         ' Test to see if a data field exists
         DataFieldIsPresent = False
-        If clientControllerId < 2 Then
+        If clientControllerId < TClientControllerId.CLIENT_CONTROLLER_ID_COUNT Then
             If inputCSVFileTestLineData(clientControllerId).dataFieldEntryCount > 0 Then
                 DataFieldIsPresent = True
             End If
@@ -609,7 +609,7 @@ Public Class CInputCSVFileTestLine
     End Function
 
     Private Sub ShowMessageForUnusedProtocolDataDescriptor(ByRef outputControlArray As COutputControlArray, clientControllerId As TClientControllerId)
-        If clientControllerId < 2 Then
+        If clientControllerId < TClientControllerId.CLIENT_CONTROLLER_ID_COUNT Then
             ' The protocol is shown counting from 1, so id 0 appears as protocol 1.
             outputControlArray.outputTextBox.AddErrorMessage("A Data Descriptor is specified for protocol " + (clientControllerId + 1).ToString +
                                                              " on line number " + inputCSVFileTestLineSourceLineNumber.ToString + " but this is not in use.")
@@ -617,14 +617,14 @@ Public Class CInputCSVFileTestLine
     End Sub
 
     Private Sub ShowMessageForUnusedProtocolDataField(ByRef outputControlArray As COutputControlArray, clientControllerId As TClientControllerId)
-        If clientControllerId < 2 Then
+        If clientControllerId < TClientControllerId.CLIENT_CONTROLLER_ID_COUNT Then
             outputControlArray.outputTextBox.AddErrorMessage("A Data Field is specified for protocol " + (clientControllerId + 1).ToString +
                                                              " on line number " + inputCSVFileTestLineSourceLineNumber.ToString + " but this is not in use.")
         End If
     End Sub
 
     Private Sub ShowMessageForUnusedProtocolDataDescriptorAndDataField(ByRef outputControlArray As COutputControlArray, clientControllerId As TClientControllerId)
-        If clientControllerId < 2 Then
+        If clientControllerId < TClientControllerId.CLIENT_CONTROLLER_ID_COUNT Then
             outputControlArray.outputTextBox.AddErrorMessage("A Data Descriptor and a Data Field are specified for protocol " + (clientControllerId + 1).ToString +
                                                              " on line number " + inputCSVFileTestLineSourceLineNumber.ToString + " but this is not in use.")
         End If
@@ -632,7 +632,7 @@ Public Class CInputCSVFileTestLine
 
     Private Sub ShowMessageForMissingProtocolDataDescriptor(ByRef inputCSVFileHeaderLine As CInputCSVFileHeaderLine,
                                                             ByRef outputControlArray As COutputControlArray, clientControllerId As TClientControllerId)
-        If clientControllerId < 2 Then
+        If clientControllerId < TClientControllerId.CLIENT_CONTROLLER_ID_COUNT Then
             ' Uses the header's client name, so the name array must hold an entry for this id.
             outputControlArray.outputTextBox.AddErrorMessage("No Data Descriptor is specified for " + inputCSVFileHeaderLine.clientNames(clientControllerId) +
                                                              " on line number " + inputCSVFileTestLineSourceLineNumber.ToString)
@@ -641,7 +641,7 @@ Public Class CInputCSVFileTestLine
 
     Private Sub ShowMessageForMissingProtocolDataField(ByRef inputCSVFileHeaderLine As CInputCSVFileHeaderLine,
                                                        ByRef outputControlArray As COutputControlArray, clientControllerId As TClientControllerId)
-        If clientControllerId < 2 Then
+        If clientControllerId < TClientControllerId.CLIENT_CONTROLLER_ID_COUNT Then
             outputControlArray.outputTextBox.AddErrorMessage("No Data Field is specified for " + inputCSVFileHeaderLine.clientNames(clientControllerId) +
                                                              " on line number " + inputCSVFileTestLineSourceLineNumber.ToString)
         End If
@@ -649,7 +649,7 @@ Public Class CInputCSVFileTestLine
 
     Private Sub ShowMessageForMissingProtocolDataDescriptorAndDataField(ByRef inputCSVFileHeaderLine As CInputCSVFileHeaderLine,
                                                                         ByRef outputControlArray As COutputControlArray, clientControllerId As TClientControllerId)
-        If clientControllerId < 2 Then
+        If clientControllerId < TClientControllerId.CLIENT_CONTROLLER_ID_COUNT Then
             outputControlArray.outputTextBox.AddErrorMessage("No Data Descriptor or Data Field is specified for " + inputCSVFileHeaderLine.clientNames(clientControllerId) +
                                                              " on line number " + inputCSVFileTestLineSourceLineNumber.ToString)
         End If
@@ -1362,7 +1362,7 @@ Public Class CInputCSVFileTestLine
     ''' </summary>
     Private Sub TestBuildInputCSVFileTestLine(ByRef inputCSVFileLine As CInputCSVFileLine, ByRef inputCSVFileLineText As String)
         ' Initialise an input CSV File line (just for testing purposes)
-        CSV_Functions_SplitCSVColumns(inputCSVFileLineText, inputCSVFileLine.inputCSVFileColumns, Nothing, False, ";")
+        CSV_Functions_SplitCSVColumns(inputCSVFileLineText, inputCSVFileLine.inputCSVFileColumns, Nothing, False, STRING_CONSTANTS_SEPARATOR_CHARACTER)
     End Sub
 
     ''' <summary>

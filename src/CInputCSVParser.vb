@@ -14,7 +14,7 @@ Public Class CInputCSVParser
 
         ' The path is built by joining projectPath and projectFileName with nothing in between, so
         ' projectPath must already end with a separator.
-        outputControlArray.outputTextBox.StartNew("Opening input CSV file " & projectData.projectPath & projectData.projectFileName & " . . . . .", Color.Black)
+        outputControlArray.outputTextBox.StartNew("Opening input CSV file " & projectData.projectPath & projectData.projectFileName & STRING_CONSTANTS_ELLIPSIS, Color.Black)
         outputControlArray.outputTextBox.AddBlankLine()
 
         Try
@@ -118,7 +118,7 @@ Public Class CInputCSVParser
         While i < inputCSVFileBufferLength
             ' Every LF byte is dropped and each other byte becomes one character through Chr, so a
             ' CRLF, a lone CR or a final LF-less line all end up split on CR alone.
-            If inputCSVFileBuffer(i) <> 10 Then extractCSVFileResult += Chr(inputCSVFileBuffer(i))
+            If inputCSVFileBuffer(i) <> STRING_CONSTANTS_LINE_FEED_CHARACTER Then extractCSVFileResult += Chr(inputCSVFileBuffer(i))
             i += 1
         End While
 
@@ -131,7 +131,7 @@ Public Class CInputCSVParser
             endOfLine = False
             While Not endOfLine And i < extractCSVFileResult.Length
                 ' If an end of string is found, then add the line to the list and continue
-                If extractCSVFileResult.Chars(i) = Chr(13) Then
+                If extractCSVFileResult.Chars(i) = Chr(STRING_CONSTANTS_CARRIAGE_RETURN_CHARACTER) Then
                     ' A CR ends the line, and an empty line still adds an empty string. For
                     ' example, "a;b" CR LF CR "c" gives "a;b", "" and "c". A lone LF does not
                     ' split, so the text on both sides of it joins into one line.
@@ -176,10 +176,10 @@ Public Class CInputCSVParser
         ' reported in one pass. The header row is checked too.
         For i = 0 To inputCSVFileLineCount - 1
             ' Check number of columns
-            inputCSVFileColumnCount = CSV_Functions.CSV_Functions_GetColumnCount(inputCSVFileLineList(i), ";")
+            inputCSVFileColumnCount = CSV_Functions.CSV_Functions_GetColumnCount(inputCSVFileLineList(i), STRING_CONSTANTS_SEPARATOR_CHARACTER)
             If inputCSVFileColumnCount <> TInputCSVFileLineColumn.INPUT_CSV_FILE_LINE_COLUMN_COUNT Then
                 ' Lines starting with "//" are comments and may have any number of columns.
-                If Not inputCSVFileLineList(i).StartsWith("//") Then
+                If Not inputCSVFileLineList(i).StartsWith(STRING_CONSTANTS_COMMENT) Then
                     outputControlArray.outputTextBox.AddErrorMessage("Line" & Str(i + 1) & " has " & inputCSVFileColumnCount.ToString & " columns," & Str(TInputCSVFileLineColumn.INPUT_CSV_FILE_LINE_COLUMN_COUNT) & " expected")
                     inputCSVParserResult = TInputCSVParserResult.INPUT_CSV_PARSER_RESULT_MISSING_DATA
                 End If
@@ -203,7 +203,7 @@ Public Class CInputCSVParser
                 inputCSVFileLine = New CInputCSVFileLine()
                 ' The returned column count is not kept. Output index i always matches raw line i,
                 ' including comment lines.
-                CSV_Functions.CSV_Functions_SplitCSVColumns(inputCSVFileRawLines(i), inputCSVFileLine.inputCSVFileColumns, inputCSVFileColumnCount, False, ";")
+                CSV_Functions.CSV_Functions_SplitCSVColumns(inputCSVFileRawLines(i), inputCSVFileLine.inputCSVFileColumns, inputCSVFileColumnCount, False, STRING_CONSTANTS_SEPARATOR_CHARACTER)
                 ReDim Preserve inputCSVFileLines(i)
                 inputCSVFileLines(i) = inputCSVFileLine
             Next i
@@ -224,7 +224,7 @@ Public Class CInputCSVParser
             ' Should at least be the header line and at least 1 test step
             For i = 1 To inputCSVFileLines.Length - 1
                 ' First column determines what kind of line it is
-                If inputCSVFileLines(i).inputCSVFileColumns(0).StartsWith("//") Then
+                If inputCSVFileLines(i).inputCSVFileColumns(0).StartsWith(STRING_CONSTANTS_COMMENT) Then
                     inputCSVFile.AddLineType(TInputCSVFileLineType.INPUT_CSV_FILE_LINE_TYPE_COMMENT_LINE)
                 Else
                     inputCSVFile.AddLineType(TInputCSVFileLineType.INPUT_CSV_FILE_LINE_TYPE_TEST_LINE)

@@ -99,8 +99,8 @@ Public Class COutputTextBox
         Dim windowsNewLine As String
         windowsNewLine = inText
 
-        windowsNewLine = windowsNewLine & Chr(13)
-        windowsNewLine = windowsNewLine & Chr(10)
+        windowsNewLine = windowsNewLine & Chr(STRING_CONSTANTS_CARRIAGE_RETURN_CHARACTER)
+        windowsNewLine = windowsNewLine & Chr(STRING_CONSTANTS_LINE_FEED_CHARACTER)
 
         ' Inserts at the stored position, then reselects the inserted range so that only the new
         ' line takes the colour.
@@ -169,7 +169,7 @@ Public Class COutputTextBox
         stringToAdd = ""
         count = 0
         Do
-            stringToAdd = stringToAdd + "="
+            stringToAdd = stringToAdd + STRING_CONSTANTS_DIVIDER
             count = count + 1
         Loop While count <= 129 ' number of '=' to insert is 130.
 
@@ -186,7 +186,7 @@ Public Class COutputTextBox
         ' clientControllerId is zero-based and is shown plus one, e.g. 0 is shown as "protocol 1".
         stringToAdd = clientName + " protocol specified as protocol " + (clientControllerId + 1).ToString + "."
 
-        AddLineToOutputTextBox(clientName + " protocol specified as protocol " + (clientControllerId + 1).ToString + ".", Color.Black)
+        AddLineToOutputTextBox(stringToAdd, Color.Black)
 
         AddBlankLine()
 

@@ -485,7 +485,7 @@ Public Class CTestCoordinator
         clientIndex = 0
         ' Only the first client whose entry is marked BIT, checked in slot order 0 then 1, is
         ' reduced to its bit. The other client's value is compared as read.
-        Do While (clientIndex < 2) And _
+        Do While (clientIndex < TClientControllerId.CLIENT_CONTROLLER_ID_COUNT) And _
                  bitFound = False
             If dataDescriptors(clientIndex).dataDescriptorItems(dataDescriptorIndex).dataDescriptorOperation = _
                                TDataDescriptorOperation.DATA_DESCRIPTOR_OPERATION_BIT Then
@@ -1061,7 +1061,7 @@ Public Class CTestCoordinator
                                dataField.dataFieldEntries(dataFieldIndex + _
                                dataDescriptorEntryIndex).dataFieldEntryText
             Else
-                stringResult = stringResult + "?"
+                stringResult = stringResult + STRING_CONSTANTS_SUBSTITUTION_CHARACTER
             End If
         Next dataDescriptorEntryIndex
     End Sub
@@ -1083,7 +1083,7 @@ Public Class CTestCoordinator
         For dataDescriptorEntryIndex = 0 To dataDescriptorEntry.dataDescriptorDataTypeCount - 1
             messageBufferByte = messageBuffer.Get8BitFromMessageBuffer
             ' Just use printable characters
-            If ((messageBufferByte >= &H20) And messageBufferByte <= &H7E) Then
+            If ((messageBufferByte >= STRING_CONSTANTS_ASCII_VISIBLE_CHARS_START) And messageBufferByte <= STRING_CONSTANTS_ASCII_VISIBLE_CHARS_END) Then
                 ' Only bytes from &H20 to &H7E are kept. For example, the bytes &H41 and &H0A give
                 ' "A?".
                 messageBufferChar = Chr(messageBufferByte)

@@ -11,32 +11,32 @@ Public Class CTestCoordinatorResultSet
     Public Sub AddResult(ByRef value As Byte, ByVal testCoordinatorResultIndex As TTestCoordinatorResultIndex)
         ' An index of 2 or more is dropped silently instead of raising, because only slots 0 and 1
         ' exist.
-        If testCoordinatorResultIndex < 2 Then
+        If testCoordinatorResultIndex < TTestCoordinatorResultIndex.TEST_COORDINATOR_RESULT_COUNT Then
             results(testCoordinatorResultIndex).AddResult(value)
         End If
     End Sub
     Public Sub AddResult(ByRef value As UInt16, ByVal testCoordinatorResultIndex As TTestCoordinatorResultIndex)
-        If testCoordinatorResultIndex < 2 Then
+        If testCoordinatorResultIndex < TTestCoordinatorResultIndex.TEST_COORDINATOR_RESULT_COUNT Then
             results(testCoordinatorResultIndex).AddResult(value)
         End If
     End Sub
     Public Sub AddResult(ByRef value As UInt32, ByVal testCoordinatorResultIndex As TTestCoordinatorResultIndex)
-        If testCoordinatorResultIndex < 2 Then
+        If testCoordinatorResultIndex < TTestCoordinatorResultIndex.TEST_COORDINATOR_RESULT_COUNT Then
             results(testCoordinatorResultIndex).AddResult(value)
         End If
     End Sub
     Public Sub AddResult(ByRef value As Single, ByVal testCoordinatorResultIndex As TTestCoordinatorResultIndex)
-        If testCoordinatorResultIndex < 2 Then
+        If testCoordinatorResultIndex < TTestCoordinatorResultIndex.TEST_COORDINATOR_RESULT_COUNT Then
             results(testCoordinatorResultIndex).AddResult(value)
         End If
     End Sub
     Public Sub AddResult(ByRef value As Double, ByVal testCoordinatorResultIndex As TTestCoordinatorResultIndex)
-        If testCoordinatorResultIndex < 2 Then
+        If testCoordinatorResultIndex < TTestCoordinatorResultIndex.TEST_COORDINATOR_RESULT_COUNT Then
             results(testCoordinatorResultIndex).AddResult(value)
         End If
     End Sub
     Public Sub AddResult(ByRef value As String, ByVal testCoordinatorResultIndex As TTestCoordinatorResultIndex)
-        If testCoordinatorResultIndex < 2 Then
+        If testCoordinatorResultIndex < TTestCoordinatorResultIndex.TEST_COORDINATOR_RESULT_COUNT Then
             results(testCoordinatorResultIndex).AddResult(value)
         End If
     End Sub
@@ -46,7 +46,7 @@ Public Class CTestCoordinatorResultSet
     ''' </summary>
     Public Sub AddAndConvertStringResult(ByRef value As String, ByVal type As TDataDescriptorDataType, _
                                          ByVal testCoordinatorResultIndex As TTestCoordinatorResultIndex)
-        If testCoordinatorResultIndex < 2 Then
+        If testCoordinatorResultIndex < TTestCoordinatorResultIndex.TEST_COORDINATOR_RESULT_COUNT Then
             results(testCoordinatorResultIndex).AddAndConvertStringResult(value, type)
         End If
     End Sub
@@ -121,15 +121,12 @@ Public Class CTestCoordinatorResultSet
         ' The source, meaning the wider side, selects the field to fill. The destination's current
         ' type selects which field the value is read from.
         Select Case testCoordinatorResultTypeSource
-            ' Each label is the next type down plus one, so it matches the wider source type.
-            ' TUSIGN8 + 1 is TUSIGN16, TUSIGN16 + 1 is TUSIGN32, TUSIGN32 + 1 is TFLOAT and TFLOAT
-            ' + 1 is TDOUBLE.
-            Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TUSIGN8 + 1
+            Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TUSIGN16
                 If testCoordinatorResultTypeDestination = TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TUSIGN8 Then
                     results(testCoordinatorResultIndex).dataTUSIGN16 = _
                     results(testCoordinatorResultIndex).dataTUSIGN8
                 End If
-            Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TUSIGN16 + 1
+            Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TUSIGN32
                 Select Case testCoordinatorResultTypeDestination
                     Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TUSIGN8
                         results(testCoordinatorResultIndex).dataTUSIGN32 = _
@@ -140,7 +137,7 @@ Public Class CTestCoordinatorResultSet
                 End Select
             ' A Single holds integers exactly only up to 16777216 (2^24). A TUSIGN32 value of
             ' 16777217 lands here as 16777216.
-            Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TUSIGN32 + 1
+            Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TFLOAT
                 Select Case testCoordinatorResultTypeDestination
                     Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TUSIGN8
                         results(testCoordinatorResultIndex).dataTFLOAT = _
@@ -154,7 +151,7 @@ Public Class CTestCoordinatorResultSet
                 End Select
             ' Double holds every UInt32 and every Single exactly, so widening to TDOUBLE loses
             ' nothing.
-            Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TFLOAT + 1
+            Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TDOUBLE
                 Select Case testCoordinatorResultTypeDestination
                     Case TDataDescriptorDataType.DATA_DESCRIPTOR_DATA_TYPE_TUSIGN8
                         results(testCoordinatorResultIndex).dataTDOUBLE = _
@@ -180,14 +177,14 @@ Public Class CTestCoordinatorResultSet
 
         ' Both slots must exist before use. Every other member reads results(0) and results(1)
         ' without checking for Nothing.
-        For testCoordinatorResultIndex = TTestCoordinatorResultIndex.TEST_COORDINATOR_RESULT_INDEX_1 To 1
+        For testCoordinatorResultIndex = TTestCoordinatorResultIndex.TEST_COORDINATOR_RESULT_INDEX_1 To TTestCoordinatorResultIndex.TEST_COORDINATOR_RESULT_INDEX_2
             results(testCoordinatorResultIndex) = New CTestCoordinatorResult
         Next
     End Sub
     Public Sub GetResultText(ByVal testCoordinatorResultIndex As TTestCoordinatorResultIndex, _
                              ByRef resultText As String)
         ' An index of 2 or more leaves resultText as the caller passed it.
-        If testCoordinatorResultIndex < 2 Then
+        If testCoordinatorResultIndex < TTestCoordinatorResultIndex.TEST_COORDINATOR_RESULT_COUNT Then
             results(testCoordinatorResultIndex).GetResultText(resultText)
         End If
     End Sub

@@ -183,20 +183,18 @@ Public Class HvPvM
 
         If inputCSVFile.inputCSVFileHeaderLine.clientCount > 0 Then
 
-            ' Index 1 is the Configure menu, from the File, Configure, Font order in the designer.
-            ' It starts disabled and is enabled here only. Reordering the menu strip changes which
-            ' item this touches.
-            MenuStrip1.Items(1).Enabled = True
+            ' The Configure menu starts disabled and is enabled here only.
+            ConfigureToolStripMenuItem.Enabled = True
             'Configure menu Client Controller 1 name
             ConfigureClientController1ToolStripMenuItem.Visible = True
             ' clientNames is indexed by ID, so with one client in use item 1 takes the name of
             ' whichever ID is in use. Item 2 needs clientCount above 1, when both IDs are in use.
-            ConfigureClientController1ToolStripMenuItem.Text = inputCSVFile.inputCSVFileHeaderLine.clientNames(If(inputCSVFile.inputCSVFileHeaderLine.clientInUse(0), 0, 1))
+            ConfigureClientController1ToolStripMenuItem.Text = inputCSVFile.inputCSVFileHeaderLine.clientNames(If(inputCSVFile.inputCSVFileHeaderLine.clientInUse(TClientControllerId.CLIENT_CONTROLLER_ID_1), TClientControllerId.CLIENT_CONTROLLER_ID_1, TClientControllerId.CLIENT_CONTROLLER_ID_2))
 
             If inputCSVFile.inputCSVFileHeaderLine.clientCount > 1 Then
                 'Configure menu Client Controller 2 name
                 ConfigureClientController2ToolStripMenuItem.Visible = True
-                ConfigureClientController2ToolStripMenuItem.Text = inputCSVFile.inputCSVFileHeaderLine.clientNames(1)
+                ConfigureClientController2ToolStripMenuItem.Text = inputCSVFile.inputCSVFileHeaderLine.clientNames(TClientControllerId.CLIENT_CONTROLLER_ID_2)
 
             Else
                 ConfigureClientController2ToolStripMenuItem.Visible = False
